@@ -1,0 +1,67 @@
+Partial Class TableForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ChangeValueToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip3 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CopyToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents InsertLineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteLineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip2 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CopyToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents InsertColumnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteColumnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents UndoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RedoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents EditEToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UndoUToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RedoRToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem40 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CopyCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PastePToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SetValueToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EnigmaNToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WriteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerifyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FileFToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewNToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PropertyPToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SaveSToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveAsAToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents MapnameToolStripStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents WriteDateToolStripStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel6 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents CommentToolStripStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents UndoToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RedoToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CopyToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PasteToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ValueSetToolStripComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ValuesetToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents DecreaseToolStripDropDownButton As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents IncreaseToolStripDropDownButton As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents MagnificationsToolStripDropDownButton As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents WriteToolStripButton As System.Windows.Forms.ToolStripButton
+
+End Class
