@@ -26,7 +26,7 @@ Partial Public Class Form1
     ''' order. readTemp must hold 2048 * banks.Count bytes. Returns False after the first failure or
     ''' a cancel, once the message has been shown.
     ''' </summary>
-    Public Function readdata(ByVal formtitle As String, ByVal banks() As Integer)
+    Public Function readdata(ByVal formtitle As String, ByVal ParamArray banks() As Integer)
         Dim i, n As Integer
         Dim j As Integer
         Dim tmp1, tmp2 As Byte

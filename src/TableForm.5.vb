@@ -1,9 +1,6 @@
 Partial Public Class TableForm
     Inherits System.Windows.Forms.Form
 
-    Public Property dataType As Integer 'データ種類
-    Public Property saveFlag As Boolean 'データするかのフラグ
-
     Private Sub ValuesetToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ValuesetToolStripButton.Click, ChangeValueToolStripMenuItem.Click, SetValueToolStripMenuItem.Click
         Dim dselected As Decimal
 
