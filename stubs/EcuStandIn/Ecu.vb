@@ -50,8 +50,8 @@ Public Class Ecu
                     session = ""
                 End Using
             End While
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            ' Stop ends the listener.
         End Try
     End Sub
 
@@ -114,8 +114,9 @@ Public Class Ecu
     Public Function Answer(ByVal command As String) As String
         Dim number As String = command.Substring(1, 2)
         If command(0) = "v"c Then
-            If session <> "" And session <> number Then Return "E1"
-            If command.Substring(8) <> Password.PadRight(16) Then Return "E2"
+            ' The sign-on reply is always 30 bytes, an error one too.
+            If session <> "" And session <> number Then Return "E1".PadRight(30)
+            If command.Substring(8) <> Password.PadRight(16) Then Return "E2".PadRight(30)
             session = number
             Return ("V:" & Version & Model & "UP" & ProgramDate).PadRight(30)
         End If

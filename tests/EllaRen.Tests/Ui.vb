@@ -90,7 +90,8 @@ Public Module Ui
             If index >= 0 Then
                 Dim handler As Action(Of Form) = handlers(index).Value
                 handlers.RemoveAt(index)
-                handler(f)
+                ' Run after this tick, so a box the handler opens is answered by a later tick.
+                f.BeginInvoke(New Action(Sub() handler(f)))
             ElseIf f.Modal Then
                 unanswered(f) = If(unanswered.ContainsKey(f), unanswered(f), 0) + 1
                 If unanswered(f) > 100 Then f.DialogResult = DialogResult.Cancel
