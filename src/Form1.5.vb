@@ -464,7 +464,7 @@ Partial Public Class Form1
             If SUBFORM_FLAG(childFrm.dataType) = True Then
                 PrintLine(newfilenum, "")
                 ansstr = vbTab
-                For z_num As Integer = 1 To SPDCOLUM(childFrm.dataType) - 1
+                For z_num As Integer = 0 To SPDCOLUM(childFrm.dataType) - 1
                     ' Multiplying by 10 reverses the divide by 10 applied when the sub data was
                     ' read.
                     sub_data = childFrm.subdata(z_num) * 10

@@ -15,6 +15,7 @@ Public Module Ui
     Private ReadOnly work As New BlockingCollection(Of Action)
     Private ReadOnly handlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly messageBoxType As Type = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic)
+    Private ReadOnly dialogFormType As Type = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic)
     Private ReadOnly unanswered As New Dictionary(Of Form, Integer)
     Private watcher As System.Windows.Forms.Timer
 
@@ -72,6 +73,30 @@ Public Module Ui
     Public Sub Answer(ByVal result As DialogResult)
         handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(messageBoxType, Sub(f) f.DialogResult = result))
     End Sub
+
+    ''' <summary>The next file dialog is answered with this path.</summary>
+    Public Sub SaveAs(ByVal path As String)
+        handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(dialogFormType, Sub(f)
+            Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+            Dim dialog As Object = dialogFormType.GetField("owner", flags).GetValue(f)
+            CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = path
+            CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+        End Sub))
+    End Sub
+
+    ''' <summary>A map window made as readMap1 makes one, with value(column, row) in each cell.</summary>
+    Public Function NewMap(ByVal dataType As Integer, ByVal value As Func(Of Integer, Integer, Decimal), Optional ByVal subValue As Decimal = 0) As TableForm
+        Dim maindata(SPDCOLUM(dataType), 20) As Decimal
+        Dim subdata(SPDCOLUM(dataType)) As Decimal
+        For x As Integer = 0 To SPDCOLUM(dataType) - 1
+            For y As Integer = 0 To 20
+                maindata(x, y) = value(x, y)
+            Next
+            subdata(x) = subValue
+        Next
+        Main.tableForm_Create(maindata, subdata, dataType, DATATYPE_CONST(dataType), "test" & dataType & MAP_EXT(dataType), "", "", "", "2.0", DATAMODEL, "comment " & dataType)
+        Return Children(Of TableForm)().Last()
+    End Function
 
     ' Message boxes are recorded and answered: as queued, else with OK, Cancel or No.
     ' Any other window left waiting is closed after a few seconds, so no test hangs on one.
