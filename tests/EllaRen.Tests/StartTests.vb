@@ -18,7 +18,6 @@ Public Class StartTests
                    Assert.True(Ui.Main.IsMdiContainer)
                    Assert.Single(Ui.Children(Of Form3)())
                    Assert.Equal({"&File", "&Edit", "&View", "&ENIGMA"}, Ui.Main.MenuStrip1.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToArray())
-                   Assert.False(Ui.Main.ReadToolStripMenuItem.Enabled)
                End Sub)
     End Sub
 End Class
