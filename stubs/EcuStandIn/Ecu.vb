@@ -21,6 +21,7 @@ Public Class Ecu
     Private ReadOnly writeBuffer(2047) As Byte
     Private session As String = ""
     Private listener As TcpListener
+    Private client As TcpClient
 
     Public Sub Start()
         If MemoryFile <> "" AndAlso File.Exists(MemoryFile) Then
@@ -36,12 +37,14 @@ Public Class Ecu
 
     Public Sub [Stop]()
         listener.Stop()
+        If client IsNot Nothing Then client.Close()
     End Sub
 
     Private Sub Serve()
         Try
             While True
-                Using client As TcpClient = listener.AcceptTcpClient()
+                client = listener.AcceptTcpClient()
+                Using client
                     client.NoDelay = True
                     Try
                         Talk(client)
