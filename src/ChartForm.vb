@@ -83,7 +83,7 @@ Public Class ChartForm
         For i As Integer = 0 To t_max
             Dim x As Single = i * x_width / t_max + graph_x
             If i > 0 And i < t_max Then g.DrawLine(Pens.LightGray, x, y_width + graph_y - 1, x, graph_y + 1)
-            If i Mod 2 = 0 Or i = t_max Then g.DrawString(i * SPDRESOLUTION(datatype), labelFont, Brushes.Black, x, y_width + graph_y, sf)
+            If i Mod 4 = 0 Or i = t_max Then g.DrawString(i * SPDRESOLUTION(datatype), labelFont, Brushes.Black, x, y_width + graph_y, sf)
         Next
 
         'データプロット: 各スロットル行を1本の線で

@@ -46,21 +46,21 @@ Partial Public Class Form1
 
     '画面配置の初期値
     Public Sub adjform_init()
-        panelform_w = 260
-        panelform_h = 330
+        panelform_w = 220
+        panelform_h = 300
         panelform_x = 0
         panelform_y = 0
         For i As Integer = 0 To 3
             tableForm_x(i) = panelform_w + i * 20
             tableForm_y(i) = i * 20
-            tableForm_w(i) = 900
-            tableForm_h(i) = 540
-            graphForm_w(i) = 500
-            graphForm_h(i) = 400
+            tableForm_w(i) = 600
+            tableForm_h(i) = 520
+            graphForm_w(i) = 400
+            graphForm_h(i) = 520
             subForm_x(i) = tableForm_x(i)
             subForm_y(i) = tableForm_y(i) + tableForm_h(i)
             subForm_w(i) = tableForm_w(i)
-            subForm_h(i) = 250
+            subForm_h(i) = 230
         Next
     End Sub
 

@@ -91,6 +91,7 @@ Partial Public Class TableForm
             AddHandler DataGridViewUserControl1.CellFormatting, AddressOf Me.DataGridViewUserControl1_CellFormatting
             AddHandler DataGridViewUserControl1.EditingControlShowing, AddressOf Me.DataGridViewUserControl1_EditingControlShowing
             AddHandler DataGridViewUserControl1.KeyPress, AddressOf dataGridViewTextBox_KeyPress
+            AddHandler DataGridViewUserControl1.SelectionChanged, AddressOf DataGridViewUserControl1_SelectionChanged
         End With
         'データグリッドビューにパラメータを渡す
         moduleinfo = PropertyInfo

@@ -63,6 +63,7 @@ Public Class dwellForm
         formTitleSet()
 
         notchangeflag = False
+        tooltip1 = New System.Windows.Forms.ToolTip
 
         y_max = Convert.ToSingle(SUBFORM_Y_MAX(datatype))
         y_min = Convert.ToSingle(SUBFORM_Y_MIN(datatype))
@@ -275,6 +276,70 @@ Public Class dwellForm
         Next
 
         submenu.refresh()
+    End Sub
+
+    '点の選択: ドラッグで枠内の点、クリックでその点だけ、空いた所のクリックで解除
+    Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+        Beg_P = e.Location
+        Mov_P = e.Location
+        ptFrom = e.Location
+        ptTo = e.Location
+        On_Drag = True
+        On_Drag_OutofArea = False
+    End Sub
+
+    Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
+        If On_Drag Then
+            ' The frame is drawn once the pointer leaves a few pixels around the start; each
+            ' move erases the last frame by drawing it again.
+            If On_Drag_OutofArea Then
+                ReverseRectangle(PictureBox1)
+            ElseIf Math.Abs(e.X - Beg_P.X) <= 3 And Math.Abs(e.Y - Beg_P.Y) <= 3 Then
+                Exit Sub
+            End If
+            On_Drag_OutofArea = True
+            Mov_P = e.Location
+            ptTo = e.Location
+            ReverseRectangle(PictureBox1)
+        ElseIf t_max > 0 Then
+            '値のツールチップ
+            Dim x_width As Single = PictureBox1.Width - graph_x - 10
+            Dim index As Integer = CInt((e.X - graph_x) * t_max / x_width)
+            If index < 0 Then index = 0
+            If index > t_max Then index = t_max
+            If index <> Target_Index Or tooltip1.GetToolTip(PictureBox1) = "" Then
+                Target_Index = index
+                tooltip1.SetToolTip(PictureBox1, (index * SPDRESOLUTION(datatype)) & "rpm: " & DirectCast(frmMDItable.subdata, Array)(index))
+            End If
+        End If
+    End Sub
+
+    Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            ' The menu's handlers repaint through submenu.
+            submenu = PictureBox1
+            ContextMenuStrip1.Show(PictureBox1, e.Location)
+            Exit Sub
+        End If
+        If Not On_Drag Then Exit Sub
+        On_Drag = False
+        If On_Drag_OutofArea Then
+            ReverseRectangle(PictureBox1)
+            Dim rc As Rectangle = Rectangle.FromLTRB(Math.Min(Beg_P.X, Mov_P.X), Math.Min(Beg_P.Y, Mov_P.Y), Math.Max(Beg_P.X, Mov_P.X), Math.Max(Beg_P.Y, Mov_P.Y))
+            For i As Integer = 0 To t_max
+                Marker_Select(i) = rc.Contains(CInt(Marker_X(i)), CInt(Marker_Y(i)))
+            Next
+        Else
+            clickposition = -1
+            For i As Integer = 0 To t_max
+                If Math.Abs(Marker_X(i) - e.X) <= 4 And Math.Abs(Marker_Y(i) - e.Y) <= 4 Then clickposition = i
+            Next
+            For i As Integer = 0 To t_max
+                Marker_Select(i) = (i = clickposition)
+            Next
+        End If
+        PictureBox1.Refresh()
     End Sub
 
 End Class
