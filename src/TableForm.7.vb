@@ -123,7 +123,8 @@ Partial Public Class TableForm
             ' removed, so column indexes stay the same at every zoom level.
             Dim mod0 As Double = col Mod (2 ^ zoom_size)
             If mod0 <> 0 Then
-                DataGridViewUserControl1.Columns(col).Width = 0
+                ' The narrowest a column takes (Windows raises 0 to it, Mono refuses 0).
+                DataGridViewUserControl1.Columns(col).Width = DataGridViewUserControl1.Columns(col).MinimumWidth
             Else
                 DataGridViewUserControl1.Columns(col).Width = CInt(new_w)
             End If
