@@ -240,4 +240,35 @@ Public Class TableTests
                    Ui.CloseAll(Of TableForm)()
                End Sub)
     End Sub
+    <Fact>
+    Public Sub Page_setup_keeps_its_margins_for_the_print_preview()
+        Ui.Run(Sub()
+                   Dim map As TableForm = Ui.NewMap(2, Function(x, y) 10D)
+                   Ui.OnDialog(Sub(d)
+                                   Ui.DialogControl(Of TextBox)(d, "textbox_left").Text = "30"
+                                   Ui.DialogControl(Of RadioButton)(d, "radio_landscape").Checked = True
+                                   Ui.DialogControl(Of Button)(d, "button_ok").PerformClick()
+                               End Sub)
+                   map.PageSettingUToolStripMenuItem.PerformClick()
+                   Try
+                       Assert.Equal(118, Global.EllaRen.My.MySettings.Default.printMarginLeft) ' 30 mm in hundredths of an inch
+                       Assert.True(Global.EllaRen.My.MySettings.Default.printLandscape)
+                       Dim other As TableForm = Ui.NewMap(3, Function(x, y) 1D)
+                       Dim settings As Drawing.Printing.PageSettings = Nothing
+                       Ui.OnShown(Of PrintPreviewDialog)(Sub(f)
+                                                             Ui.Pump(500)
+                                                             settings = f.Document.DefaultPageSettings
+                                                             f.Close()
+                                                         End Sub)
+                       other.PreviewVToolStripMenuItem.PerformClick()
+                       Assert.Equal(118, settings.Margins.Left)
+                       Assert.True(settings.Landscape)
+                       Assert.Empty(Ui.Messages)
+                   Finally
+                       Global.EllaRen.My.MySettings.Default.printMarginLeft = 100
+                       Global.EllaRen.My.MySettings.Default.printLandscape = False
+                       Ui.CloseAll(Of TableForm)()
+                   End Try
+               End Sub)
+    End Sub
 End Class

@@ -74,14 +74,23 @@ Public Module Ui
         handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(messageBoxType, Sub(f) f.DialogResult = result))
     End Sub
 
+    ''' <summary>The next common dialog (file, page setup) is handed to the action.</summary>
+    Public Sub OnDialog(ByVal action As Action(Of CommonDialog))
+        handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(dialogFormType, Sub(f) action(dialogFormType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))))
+    End Sub
+
+    ''' <summary>A private control of a common dialog.</summary>
+    Public Function DialogControl(Of T As Control)(ByVal dialog As CommonDialog, ByVal name As String) As T
+        Return DirectCast(dialog.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), T)
+    End Function
+
     ''' <summary>The next file dialog is answered with this path.</summary>
     Public Sub SaveAs(ByVal path As String)
-        handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(dialogFormType, Sub(f)
-            Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-            Dim dialog As Object = dialogFormType.GetField("owner", flags).GetValue(f)
-            CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = path
-            CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-        End Sub))
+        OnDialog(Sub(d)
+                     Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                     CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(d), ComboBox).Text = path
+                     CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(d), Button).PerformClick()
+                 End Sub)
     End Sub
 
     ''' <summary>A map window made as readMap1 makes one, with value(column, row) in each cell.</summary>
