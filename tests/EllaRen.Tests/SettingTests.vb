@@ -114,9 +114,10 @@ Public Class SettingTests
     Public Sub Replacer_menu_says_there_is_none()
         Ui.Run(Sub()
                    Ui.NewEcu()
-                   Ui.Connect()
-                   Ui.Main.ReplacerSettingToolStripMenuItem.PerformClick()
+                   Ui.OnShown(Of Form4)(Sub(f) f.ConnectButton.PerformClick())
+                   Ui.Main.ReplacerSettingToolStripMenuItem.PerformClick() ' connects first
                    Assert.Equal({R.noReplacer_message}, Ui.Messages)
+                   Assert.False(Ui.Main.ReplacerSettingToolStripMenuItem.Available) ' hidden on this model
                End Sub)
     End Sub
 End Class
