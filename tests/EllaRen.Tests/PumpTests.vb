@@ -61,6 +61,11 @@ Public Class PumpTests
         Ui.Run(Sub()
                    Dim file As String = Path.Combine(Path.GetTempPath(), "pump-" & Guid.NewGuid().ToString("N"))
                    Dim pump As pumpForm = NewPump()
+                   pump.DataGridView1.CurrentCell = pump.DataGridView1(2, 0)
+                   pump.DataGridView1.BeginEdit(True)
+                   pump.DataGridView1.EditingControl.Text = "5000" ' above y_max
+                   pump.DataGridView1.EndEdit()
+                   Assert.Equal(20D, pump.pumpdata(0, 2))
                    Ui.SaveAs(file)
                    pump.SaveAsToolStripButton.PerformClick()
                    Dim lines As String() = IO.File.ReadAllLines(file & ".egp")
