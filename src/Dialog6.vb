@@ -15,13 +15,7 @@ Public Class Dialog6
         CloseButton.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Controls.AddRange(New Control() {TextBox1, CloseButton})
         Me.CancelButton = CloseButton
-        Me.Text = "Map confirm"
-        Me.ClientSize = New Size(484, 438)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Map confirm", New Size(484, 438))
     End Sub
 
     Private Sub Dialog6_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load

@@ -13,13 +13,7 @@ Public Class Form10
         TestButton.Text = "Read status"
         StatusListBox.SetBounds(12, 46, 300, 220)
         Me.Controls.AddRange(New Control() {TestButton, StatusListBox})
-        Me.Text = "Communication test"
-        Me.ClientSize = New Size(324, 278)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Communication test", New Size(324, 278))
     End Sub
 
     Private Sub TestButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TestButton.Click

@@ -9,10 +9,6 @@ Public Class Form15
         CloseButton.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Controls.Add(CloseButton)
         Me.CancelButton = CloseButton
-        Me.Text = "Replacer setting"
-        Me.ClientSize = New Size(290, 50)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Replacer setting", New Size(290, 50))
     End Sub
 End Class

@@ -24,13 +24,7 @@ Public Class Form17
         CancelButton1.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Controls.AddRange(New Control() {ModeLabel, RegularRadioButton, ProRadioButton, OKButton, CancelButton1})
         Me.CancelButton = CancelButton1
-        Me.Text = "Ignition mode"
-        Me.ClientSize = New Size(324, 132)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Ignition mode", New Size(324, 132))
     End Sub
 
     Private Sub Form17_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load

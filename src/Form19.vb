@@ -28,13 +28,7 @@ Public Class Form19
         Me.Controls.AddRange(New Control() {OKButton, CancelButton1})
         Me.AcceptButton = OKButton
         Me.CancelButton = CancelButton1
-        Me.Text = My.Resources.title_data_read
-        Me.ClientSize = New Size(274, 184)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, My.Resources.title_data_read, New Size(274, 184))
     End Sub
 
     Private Sub OKButton_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -32,13 +32,7 @@ Public Class Form6
         InitButton.Text = "Initial values"
         WriteButton.Text = My.Resources.title_data_write
         Me.Controls.AddRange(New Control() {lowLabel, highLabel, LowNumericUpDown, HighNumericUpDown, LowButton, HighButton, InitButton, WriteButton})
-        Me.Text = "TPS setting"
-        Me.ClientSize = New Size(344, 118)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "TPS setting", New Size(344, 118))
     End Sub
 
     Private Sub Form6_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load

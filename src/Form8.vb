@@ -16,13 +16,7 @@ Public Class Form8
         WriteButton.SetBounds(220, 10, 90, 26)
         WriteButton.Text = My.Resources.title_data_write
         Me.Controls.AddRange(New Control() {Label1, RevLimitNumericUpDown, WriteButton})
-        Me.Text = "Rev limit"
-        Me.ClientSize = New Size(322, 48)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Rev limit", New Size(322, 48))
     End Sub
 
     Private Sub Form8_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load

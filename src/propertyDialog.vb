@@ -22,13 +22,7 @@ Public Class propertyDialog
         CancelButton1.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Controls.AddRange(New Control() {InfoLabel, commentLabel, CommentTextBox, OKButton, CancelButton1})
         Me.CancelButton = CancelButton1
-        Me.Text = "Properties"
-        Me.ClientSize = New Size(424, 294)
-        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        FixedDialog(Me, "Properties", New Size(424, 294))
     End Sub
 
     Private Sub propertyDialog_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
