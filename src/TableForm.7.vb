@@ -119,11 +119,10 @@ Partial Public Class TableForm
             DataGridViewUserControl1.Rows(row).Height = CInt(cell_h)
         Next row
         For col = 0 To DataGridViewUserControl1.ColumnCount - 1
-            ' Columns that are not multiples of 2^zoom_size get width 0 and are hidden, not
-            ' removed, so column indexes stay the same at every zoom level.
+            ' Columns that are not multiples of 2^zoom_size get their minimum width and are hidden,
+            ' not removed, so column indexes stay the same at every zoom level.
             Dim mod0 As Double = col Mod (2 ^ zoom_size)
             If mod0 <> 0 Then
-                ' The narrowest a column takes (Windows raises 0 to it, Mono refuses 0).
                 DataGridViewUserControl1.Columns(col).Width = DataGridViewUserControl1.Columns(col).MinimumWidth
             Else
                 DataGridViewUserControl1.Columns(col).Width = CInt(new_w)
