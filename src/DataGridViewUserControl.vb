@@ -14,8 +14,12 @@ Public Class DataGridViewUserControl
         If cellMouseClickKey Is Nothing Then Exit Sub
         Dim hit As HitTestInfo = HitTest(e.X, e.Y)
         If hit.Type = DataGridViewHitTestType.RowHeader Or hit.Type = DataGridViewHitTestType.ColumnHeader Or hit.Type = DataGridViewHitTestType.TopLeftHeader Then
+            ' The event's point is within the header cell.
+            Dim x As Integer = e.X, y As Integer = e.Y
+            If hit.ColumnIndex >= 0 Then x -= GetColumnDisplayRectangle(hit.ColumnIndex, False).X
+            If hit.RowIndex >= 0 Then y -= GetRowDisplayRectangle(hit.RowIndex, False).Y
             Dim handler As DataGridViewCellMouseEventHandler = Events(cellMouseClickKey.GetValue(Nothing))
-            If handler IsNot Nothing Then handler(Me, New DataGridViewCellMouseEventArgs(hit.ColumnIndex, hit.RowIndex, e.X, e.Y, e))
+            If handler IsNot Nothing Then handler(Me, New DataGridViewCellMouseEventArgs(hit.ColumnIndex, hit.RowIndex, x, y, e))
         End If
     End Sub
 End Class
