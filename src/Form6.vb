@@ -42,22 +42,22 @@ Public Class Form6
         End If
     End Sub
 
-    Private Sub LowButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LowButton.Click
+    ' The sensor's raw reading (status field 3) becomes the point only within its band.
+    Private Sub takeSensor(ByVal under As Integer, ByVal upper As Integer, ByVal point As NumericUpDown)
         Dim raw As Integer = Convert.ToInt32(Form1.status_split(3), 16)
-        If raw < TPS_LOW_UNDER Or raw > TPS_LOW_UPPER Then
-            MessageBox.Show(My.Resources.tps_out_of_band & " (" & TPS_LOW_UNDER & " - " & TPS_LOW_UPPER & ": " & raw & ")", My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If raw < under Or raw > upper Then
+            MessageBox.Show(My.Resources.tps_out_of_band & " (" & under & " - " & upper & ": " & raw & ")", My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
-        LowNumericUpDown.Value = raw
+        point.Value = raw
+    End Sub
+
+    Private Sub LowButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LowButton.Click
+        takeSensor(TPS_LOW_UNDER, TPS_LOW_UPPER, LowNumericUpDown)
     End Sub
 
     Private Sub HighButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HighButton.Click
-        Dim raw As Integer = Convert.ToInt32(Form1.status_split(3), 16)
-        If raw < TPS_HI_UNDER Or raw > TPS_HI_UPPER Then
-            MessageBox.Show(My.Resources.tps_out_of_band & " (" & TPS_HI_UNDER & " - " & TPS_HI_UPPER & ": " & raw & ")", My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Exit Sub
-        End If
-        HighNumericUpDown.Value = raw
+        takeSensor(TPS_HI_UNDER, TPS_HI_UPPER, HighNumericUpDown)
     End Sub
 
     Private Sub InitButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles InitButton.Click

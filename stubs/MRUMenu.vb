@@ -5,11 +5,10 @@
 Namespace Global.CMRmedia
     Public Class MRUMenu
         Private ReadOnly menu As ToolStripMenuItem
-        Private ReadOnly maxItems As Integer
+        Private Const maxItems As Integer = 4
 
-        Public Sub New(ByVal recentFileMenuItem As ToolStripMenuItem, Optional ByVal maxEntries As Integer = 4)
+        Public Sub New(ByVal recentFileMenuItem As ToolStripMenuItem)
             menu = recentFileMenuItem
-            maxItems = maxEntries
             menu.Enabled = False
         End Sub
 

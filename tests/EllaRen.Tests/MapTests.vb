@@ -69,12 +69,7 @@ Public Class MapTests
                    Ui.NewEcu()
                    Ui.Connect()
                    Ui.Main.WriteMapDatagrid(Ui.NewMap(3, Function(x, y) 1D))
-                   Dim shown As String = Nothing
-                   Ui.OnShown(Of Dialog6)(Sub(f)
-                                              shown = f.TextBox1.Text
-                                              f.Close()
-                                          End Sub)
-                   Ui.Main.MapConfirmToolStripMenuItem.PerformClick()
+                   Dim shown As String = Ui.MapConfirmText()
                    Assert.Contains("Data type: IGNITION ADJUST", shown)
                    Assert.Contains("Comment: comment 3", shown)
                    Ui.CloseAll(Of TableForm)()

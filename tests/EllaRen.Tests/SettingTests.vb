@@ -99,12 +99,7 @@ Public Class SettingTests
                    Assert.Equal("Running mode: 1   Stored mode: 1", label)
                    Assert.False(Ui.Main.appMode)
                    Ui.Main.WriteMapDatagrid(Ui.NewMap(3, Function(x, y) 0D))
-                   Dim shown As String = Nothing
-                   Ui.OnShown(Of Dialog6)(Sub(f)
-                                              shown = f.TextBox1.Text
-                                              f.Close()
-                                          End Sub)
-                   Ui.Main.MapConfirmToolStripMenuItem.PerformClick()
+                   Dim shown As String = Ui.MapConfirmText()
                    Assert.Contains("Data type: IGNITION ADJUST", shown)
                    Ui.CloseAll(Of TableForm)()
                End Sub)

@@ -107,6 +107,17 @@ Public Module Ui
         Return Children(Of TableForm)().Last()
     End Function
 
+    ''' <summary>Runs map confirm from its menu and returns what Dialog6 shows.</summary>
+    Public Function MapConfirmText() As String
+        Dim shown As String = Nothing
+        OnShown(Of Dialog6)(Sub(f)
+                                shown = f.TextBox1.Text
+                                f.Close()
+                            End Sub)
+        Main.MapConfirmToolStripMenuItem.PerformClick()
+        Return shown
+    End Function
+
     ' Message boxes are recorded and answered: as queued, else with OK, Cancel or No.
     ' Any other window left waiting is closed after a few seconds, so no test hangs on one.
     Private Sub Watch(ByVal sender As Object, ByVal e As EventArgs)
