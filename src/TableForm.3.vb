@@ -157,6 +157,10 @@ Partial Public Class TableForm
 
         ' No undo steps exist yet for this window.
         tableUndoHistory = 0
+        UndoUToolStripMenuItem.Enabled = False
+        UndoToolStripMenuItem.Enabled = False
+        RedoRToolStripMenuItem.Enabled = False
+        RedoToolStripMenuItem.Enabled = False
 
         ToolStrip1.BackColor = Appsetting.ToolStrpColor(dataType)
 

@@ -267,7 +267,8 @@ Partial Public Class TableForm
             ' single repaint below.
             cell_color_flag = False
         Else
-            If cell_color_flag = False Then
+            ' A monitoring map holds its averages as text and keeps them while the link is down.
+            If cell_color_flag = False And Not monitor_flag Then
                 For i As Integer = 0 To Appsetting.SPDCOLUM(dataType) - 1
                     For j As Integer = 0 To 20
                         DataGridViewUserControl1.Item(i, j).Style.BackColor = Appsetting.igtocolor(DataGridViewUserControl1.Item(i, j).Value, Appsetting.tableColor_saturation, dataType)
@@ -320,6 +321,12 @@ Partial Public Class TableForm
         RedoToolStripMenuItem.Enabled = False
     End Sub
 
+    ' The tool bar's Undo and Redo follow the Edit menu's.
+    Private Sub UndoUToolStripMenuItem_EnabledChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UndoUToolStripMenuItem.EnabledChanged, RedoRToolStripMenuItem.EnabledChanged
+        UndoToolStripButton.Enabled = UndoUToolStripMenuItem.Enabled
+        RedoToolStripButton.Enabled = RedoRToolStripMenuItem.Enabled
+    End Sub
+
     Private Sub UndoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UndoToolStripMenuItem.Click, UndoUToolStripMenuItem.Click, UndoToolStripButton.Click
 
         With DataGridViewUserControl1
@@ -365,6 +372,8 @@ Partial Public Class TableForm
             saveFlag = False
             ' Redo takes no snapshot; it reloads the slot that the matching undo filled.
             tableUndoHistory += 1
+            UndoUToolStripMenuItem.Enabled = True
+            UndoToolStripMenuItem.Enabled = True
             refreshDisable = True
             For i As Integer = 0 To Appsetting.SPDCOLUM(dataType) - 1
                 For j As Integer = 0 To 20

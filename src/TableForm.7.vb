@@ -493,7 +493,11 @@ Partial Public Class TableForm
         ' unsaved table.
         pd.DocumentName = filename
         ppd.Document = pd
+        ' Mono's preview and print dialogs leave their own print controller on pd; Windows puts
+        ' the document's back, so here it is put back too.
+        Dim controller As Drawing.Printing.PrintController = pd.PrintController
         ppd.ShowDialog()
+        pd.PrintController = controller
     End Sub
 
     Private Sub PrintPToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintPToolStripMenuItem.Click
@@ -501,9 +505,11 @@ Partial Public Class TableForm
 
         pd.DocumentName = filename
         pDialog.Document = pd
+        Dim controller As Drawing.Printing.PrintController = pd.PrintController
         If (pDialog.ShowDialog() = DialogResult.OK) Then
             pd.Print()
         End If
+        pd.PrintController = controller
     End Sub
 
     Private Sub PageSettingUToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageSettingUToolStripMenuItem.Click

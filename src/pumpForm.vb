@@ -5,9 +5,10 @@
 Public Class pumpForm
     Inherits System.Windows.Forms.Form
 
-    ' Point limits of map 0 and map 1, from the two accel pump entries of the sub form tables.
+    ' Point limits of map 0 and map 1, from the two accel pump entries of the sub form tables;
+    ' the points are unsigned words, so none is below 0.
     Public Shared y_max As Single() = {SUBFORM_Y_MAX(0), SUBFORM_Y_MAX(1)}
-    Public Shared y_min As Single() = {SUBFORM_Y_MIN(0), SUBFORM_Y_MIN(1)}
+    Public Shared y_min As Single() = {0, 0}
 
     Public pumpdata As Decimal(,)
     Public accelpumpSwitch As Boolean

@@ -61,10 +61,12 @@ Public Class PumpTests
         Ui.Run(Sub()
                    Dim file As String = Path.Combine(Path.GetTempPath(), "pump-" & Guid.NewGuid().ToString("N"))
                    Dim pump As pumpForm = NewPump()
-                   pump.DataGridView1.CurrentCell = pump.DataGridView1(2, 0)
-                   pump.DataGridView1.BeginEdit(True)
-                   pump.DataGridView1.EditingControl.Text = "5000" ' above y_max
-                   pump.DataGridView1.EndEdit()
+                   For Each entry As String In {"5000", "-300"} ' above y_max, below 0
+                       pump.DataGridView1.CurrentCell = pump.DataGridView1(2, 0)
+                       pump.DataGridView1.BeginEdit(True)
+                       pump.DataGridView1.EditingControl.Text = entry
+                       pump.DataGridView1.EndEdit()
+                   Next
                    Assert.Equal(20D, pump.pumpdata(0, 2))
                    Ui.SaveAs(file)
                    pump.SaveAsToolStripButton.PerformClick()

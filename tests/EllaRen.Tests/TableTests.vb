@@ -5,12 +5,14 @@ Public Class TableTests
         target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
     End Sub
 
-    ' A click on a row header (column -1), a column header (row -1) or the corner.
-    Private Shared Sub ClickCell(ByVal map As TableForm, ByVal column As Integer, ByVal row As Integer)
+    ' A click on a cell, a row header (column -1), a column header (row -1) or the corner.
+    Private Shared Sub ClickCell(ByVal map As TableForm, ByVal column As Integer, ByVal row As Integer, Optional ByVal button As MouseButtons = MouseButtons.Left)
         Dim grid As DataGridView = map.DataGridViewUserControl1
         Dim x As Integer = If(column < 0, 5, grid.GetColumnDisplayRectangle(column, False).X + 5)
         Dim y As Integer = If(row < 0, 5, grid.GetRowDisplayRectangle(row, False).Y + 5)
-        Raise(grid, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+        For Each method As String In {"OnMouseDown", "OnMouseClick"}
+            Raise(grid, method, New MouseEventArgs(button, 1, x, y, 0))
+        Next
     End Sub
 
     Private Shared Sub SelectCells(ByVal map As TableForm, ByVal ParamArray cells As Point())
@@ -32,6 +34,8 @@ Public Class TableTests
     Public Sub Value_edits_clamp_and_undo()
         Ui.Run(Sub()
                    Dim map As TableForm = Ui.NewMap(2, Function(x, y) 10D)
+                   Dim undoRedo As ToolStripItem() = {map.UndoToolStripButton, map.RedoToolStripButton, map.UndoUToolStripMenuItem, map.RedoRToolStripMenuItem, map.UndoToolStripMenuItem, map.RedoToolStripMenuItem}
+                   Assert.True(undoRedo.All(Function(i) Not i.Enabled))
                    SelectCells(map, New Point(1, 1), New Point(2, 1))
                    map.ValueSetToolStripComboBox.Text = "20"
                    map.ValuesetToolStripButton.PerformClick()
@@ -60,13 +64,16 @@ Public Class TableTests
     <Fact>
     Public Sub Magnification_and_complement_fill_the_selection()
         Ui.Run(Sub()
-                   Dim map As TableForm = Ui.NewMap(0, Function(x, y) If(x = 4, 20D, 10D))
-                   SelectCells(map, New Point(0, 0), New Point(1, 0), New Point(2, 0), New Point(3, 0), New Point(4, 0))
+                   Dim corners As New Dictionary(Of Point, Decimal) From {{New Point(0, 0), 3000D}, {New Point(4, 0), 2960D}, {New Point(0, 2), 2800D}, {New Point(4, 2), 2760D}}
+                   Dim map As TableForm = Ui.NewMap(1, Function(x, y) If(corners.ContainsKey(New Point(x, y)), corners(New Point(x, y)), 10D))
+                   SelectCells(map, (From x In Enumerable.Range(0, 5) From y In Enumerable.Range(0, 3) Select New Point(x, y)).ToArray())
+                   ' a right click inside the selection keeps it for the cell menu
+                   ClickCell(map, 2, 1, MouseButtons.Right)
                    MenuClick(map.ContextMenuStrip1.Items, "補完")
-                   Assert.Equal({10D, 12.5D, 15D, 17.5D, 20D}, Enumerable.Range(0, 5).Select(Function(x) Cell(map, x, 0)).ToArray())
+                   map.ContextMenuStrip1.Close()
+                   Assert.Equal({2990D, 2880D, 2770D}, {Cell(map, 1, 0), Cell(map, 2, 1), Cell(map, 3, 2)})
                    MenuClick(map.MagnificationsToolStripDropDownButton.DropDownItems, "x2.0")
-                   Assert.Equal({20D, 25D, 30D, 35D, 40D}, Enumerable.Range(0, 5).Select(Function(x) Cell(map, x, 0)).ToArray())
-                   Assert.Equal(10D, Cell(map, 5, 0))
+                   Assert.Equal({5760D, 10D}, {Cell(map, 2, 1), Cell(map, 5, 0)})
                    Ui.CloseAll(Of TableForm)()
                End Sub)
     End Sub
@@ -126,6 +133,12 @@ Public Class TableTests
                    grid.EditingControl.Text = "99"
                    grid.EndEdit()
                    Assert.Equal(10D, CDec(grid(3, 3).Value))
+                   ' the typed entry is undone, redone and undone again
+                   For Each button As ToolStripButton In {map.UndoToolStripButton, map.RedoToolStripButton, map.UndoToolStripButton}
+                       Assert.True(button.Enabled)
+                       button.PerformClick()
+                       Assert.Equal(If(button Is map.UndoToolStripButton, 10D, 12.5D), CDec(grid(2, 2).Value))
+                   Next
                    Ui.CloseAll(Of TableForm)()
                End Sub)
     End Sub
@@ -234,6 +247,16 @@ Public Class TableTests
                    map.MonitorToolStripButton.PerformClick()
                    Ui.Pump(1000)
                    Assert.StartsWith("12.5" & vbLf & "(", CStr(grid(6, 10).Value))
+                   ' the averages stay while the link is down and go on while another map is written
+                   Ui.Main.Disconnect()
+                   Ui.Pump(500)
+                   Dim shown As String = CStr(grid(6, 10).Value)
+                   Assert.StartsWith("12.5" & vbLf & "(", shown)
+                   Ui.Connect()
+                   Ui.Main.WriteMapDatagrid(Ui.NewMap(3, Function(x, y) 1D))
+                   Assert.Equal({R.data_write_complete}, Ui.Messages)
+                   Ui.Pump(800)
+                   Assert.NotEqual(shown, CStr(grid(6, 10).Value))
                    map.MonitorToolStripButton.PerformClick()
                    Assert.Equal(12.5D, CDec(grid(6, 10).Value))
                    Assert.Equal(0D, CDec(grid(5, 10).Value))
@@ -263,6 +286,17 @@ Public Class TableTests
                        other.PreviewVToolStripMenuItem.PerformClick()
                        Assert.Equal(118, settings.Margins.Left)
                        Assert.True(settings.Landscape)
+                       ' a print after the preview reaches the printer
+                       Dim pdfs As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+                       Dim count As Func(Of Integer) = Function() If(Directory.Exists(pdfs), Directory.GetFiles(pdfs).Length, 0)
+                       Dim before As Integer = count()
+                       Ui.OnDialog(Sub(d) Ui.DialogControl(Of Button)(d, "accept_button").PerformClick())
+                       other.PrintPToolStripMenuItem.PerformClick()
+                       Dim until As Date = Date.Now.AddSeconds(20)
+                       While count() = before And Date.Now < until
+                           Ui.Pump(200)
+                       End While
+                       Assert.Equal(before + 1, count())
                        Assert.Empty(Ui.Messages)
                    Finally
                        Global.EllaRen.My.MySettings.Default.printMarginLeft = 100
