@@ -14,7 +14,10 @@ Public Class SettingTests
                                             f.LowButton.PerformClick()
                                             f.HighButton.PerformClick() ' 1200 is outside the high band
                                             Ui.Ecu.ThrottleSensor = 3000
-                                            Ui.Pump(500)
+                                            Dim until As Date = Date.Now.AddSeconds(5) ' until a poll has read it
+                                            While Convert.ToInt32(Ui.Main.status_split(3), 16) <> 3000 And Date.Now < until
+                                                Ui.Pump(100)
+                                            End While
                                             f.LowButton.PerformClick()  ' 3000 is outside the low band
                                             f.HighButton.PerformClick()
                                             f.WriteButton.PerformClick()
