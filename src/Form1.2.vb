@@ -30,7 +30,7 @@ Partial Public Class Form1
         Dim i, n As Integer
         Dim j As Integer
         Dim tmp1, tmp2 As Byte
-        Dim sum As Integer
+        Dim sum, check As Integer
         Dim return_value As Boolean = True
 
         ' These flags are cleared at the end. Every failure leaves the loops with Exit For rather
@@ -103,8 +103,12 @@ Partial Public Class Form1
 
                 ' This is tested before the length because an error reply is shorter than 74 bytes
                 ' and would otherwise be reported as a length error.
-                If ((rDATA(0) = Asc("E")) Or (rDATA(1) = Asc("1"))) Then
+                If ((rDATA(0) = Asc("E")) And (rDATA(1) = Asc("1"))) Then
                     MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    return_value = False
+                    Exit For
+                ElseIf ((rDATA(0) = Asc("E")) And (rDATA(1) = Asc("2"))) Then
+                    MessageBox.Show(My.Resources.comm_failure_send, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     return_value = False
                     Exit For
                 End If
@@ -128,7 +132,7 @@ Partial Public Class Form1
                 For c As Integer = 0 To 69
                     sum = sum + rDATA(c)
                 Next
-                If (sum And 65535) <> Convert.ToInt32(Chr(rDATA(70)) & Chr(rDATA(71)) & Chr(rDATA(72)) & Chr(rDATA(73)), 16) Then
+                If Not Integer.TryParse(Chr(rDATA(70)) & Chr(rDATA(71)) & Chr(rDATA(72)) & Chr(rDATA(73)), Globalization.NumberStyles.AllowHexSpecifier, Nothing, check) OrElse (sum And 65535) <> check Then
                     'チェックサムのチェックして
                     MessageBox.Show(My.Resources.comm_failure_checksum & "CHECKSUM:" & sum & vbLf & vbLf & "DATA:" & Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     return_value = False
@@ -175,7 +179,7 @@ Partial Public Class Form1
     Public Function readword(ByVal formtitle As String, ByVal offset As Integer)
         Dim i, n As Integer
         Dim tmp1, tmp2 As Byte
-        Dim sum As Integer
+        Dim sum, check As Integer
         Dim return_value As Boolean = True
 
         commUse = True
@@ -222,14 +226,18 @@ Partial Public Class Form1
 
             '結果格納クラスの作成
             If bRet = False Then
-                MessageBox.Show(My.Resources.comm_failure_length & vbLf & "DATA:" & Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(My.Resources.comm_failure & vbLf & "DATA:" & Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 return_value = False
                 Exit For
             End If
 
 
-            If (rDATA(0) = Asc("E")) Or (rDATA(1) = Asc("1")) Then
+            If (rDATA(0) = Asc("E")) And (rDATA(1) = Asc("1")) Then
                 MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                return_value = False
+                Exit For
+            ElseIf (rDATA(0) = Asc("E")) And (rDATA(1) = Asc("2")) Then
+                MessageBox.Show(My.Resources.comm_failure_send, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 return_value = False
                 Exit For
             End If
@@ -253,7 +261,7 @@ Partial Public Class Form1
             For i = 0 To 69
                 sum = sum + rDATA(i)
             Next
-            If (sum And 65535) <> Convert.ToInt32(Chr(rDATA(70)) & Chr(rDATA(71)) & Chr(rDATA(72)) & Chr(rDATA(73)), 16) Then
+            If Not Integer.TryParse(Chr(rDATA(70)) & Chr(rDATA(71)) & Chr(rDATA(72)) & Chr(rDATA(73)), Globalization.NumberStyles.AllowHexSpecifier, Nothing, check) OrElse (sum And 65535) <> check Then
                 'チェックサムのチェックして
                 MessageBox.Show(My.Resources.comm_failure_checksum & vbLf & "CHECKSUM:" & sum & vbLf & "DATA:" & Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 return_value = False
@@ -308,8 +316,7 @@ Partial Public Class Form1
             Return False
         End If
 
-        ' Here both "E" and "1" must match to count as an error. readdata and readword accept
-        ' either one.
+        ' Here, as in readdata and readword, both "E" and "1" must match to count as an error.
         If ((rDATA(0) = Asc("E")) And (rDATA(1) = Asc("1"))) Then
             Return False
         End If

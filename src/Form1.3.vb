@@ -12,7 +12,7 @@ Partial Public Class Form1
         Dim bankNo As Integer, writeBuff As Integer
         Dim charCode As Byte
         Dim dataUnit As Integer
-        Dim checkSum As Integer
+        Dim checkSum, check As Integer
         Dim ret As Boolean = True
 
         commUse = True
@@ -129,7 +129,7 @@ Partial Public Class Form1
                         , My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ret = False
                     Exit For
-                ElseIf (checkSum And &HFFFF) <> Convert.ToInt32(Chr(rDATA(6)) & Chr(rDATA(7)) & Chr(rDATA(8)) & Chr(rDATA(9)), 16) Then
+                ElseIf Not Integer.TryParse(Chr(rDATA(6)) & Chr(rDATA(7)) & Chr(rDATA(8)) & Chr(rDATA(9)), Globalization.NumberStyles.AllowHexSpecifier, Nothing, check) OrElse (checkSum And &HFFFF) <> check Then
 
                     MessageBox.Show(My.Resources.comm_failure_checksum _
                         & Constants.vbLf & "CHECKSUM:" & CStr(checkSum) _
@@ -167,9 +167,15 @@ Partial Public Class Form1
                         , My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ret = False
                     Exit For
-                ElseIf rDATA(0) = 69 Or rDATA(1) = 49 Then
+                ElseIf rDATA(0) = 69 And rDATA(1) = 49 Then
                     MessageBox.Show(My.Resources.comm_socket_used,
                         My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    ret = False
+                    Exit For
+                ElseIf rDATA(0) = 69 And rDATA(1) = 50 Then
+                    MessageBox.Show(My.Resources.comm_failure_send _
+                        & Constants.vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & Constants.vbLf + Constants.vbLf _
+                        , My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ret = False
                     Exit For
                 ElseIf rDATA(0) = 87 And Chr(rDATA(1)) & Chr(rDATA(2)) & Chr(rDATA(3)) & Chr(rDATA(4)) = Strings.Right("000" & Hex(&H2400), 4) Then

@@ -37,7 +37,7 @@ Partial Public Class Form1
         Dim block As Integer
         Dim blocknum As Integer = 16
         Dim j As Byte
-        Dim temp As Integer
+        Dim temp, check As Integer
         Dim ret As Boolean = True
 
         Application.UseWaitCursor = True
@@ -58,11 +58,11 @@ Partial Public Class Form1
         Loop
         If commBusy Then
             MessageBox.Show(My.Resources.comm_err_timeout, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return False
+            Return commFail()
         End If
         If ProgDialog.DialogResult = Windows.Forms.DialogResult.Abort Then
             MessageBox.Show(formtitle & " " & My.Resources.title_data_abort, My.Resources.messagebox_infomation, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return False
+            Return commFail()
         End If
         ' The address is offset + &H2000 as four upper-case hex digits. For example, socketNo 1
         ' and offset &H40 give "i01:2040:". If the sum passes &HFFFF, Strings.Right drops its high
@@ -70,23 +70,26 @@ Partial Public Class Form1
         wDATA = "i" & socketNo.ToString("D2") & ":" & Strings.Right("000" + Hex(offset + &H2000), 4) + ":"
         dLen = Len(wDATA)
         If write_read_comm(6) = False Then
-            Return False
+            Return commFail()
         End If
         If bRet = False Or rLen <> 6 Then
             ' Raw reply bytes are shown decoded as code page 932 text.
             MessageBox.Show(My.Resources.comm_failure_length & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return False
+            Return commFail()
         End If
-        ' Either &H45 in the first byte or &H31 in the second is reported as the socket already in
-        ' use, before the format is checked.
-        If rDATA(0) = &H45 Or rDATA(1) = &H31 Then
+        ' E1 is reported as the socket already in use and E2 as a send failure, before the format
+        ' is checked.
+        If rDATA(0) = &H45 And rDATA(1) = &H31 Then
             MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return False
+            Return commFail()
+        ElseIf rDATA(0) = &H45 And rDATA(1) = &H32 Then
+            MessageBox.Show(My.Resources.comm_failure_send, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return commFail()
         End If
         ' The accepted reply is &H49 followed by the same four address digits that were sent.
         If rDATA(0) <> &H49 Or Chr(rDATA(1)) & Chr(rDATA(2)) & Chr(rDATA(3)) & Chr(rDATA(4)) <> Strings.Right("000" + Hex(offset + &H2000), 4) Then
             MessageBox.Show(My.Resources.comm_failure_format & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return False
+            Return commFail()
         End If
 
         ' Two blocks of 16 bytes are sent, so readTemp must hold at least 32 bytes. Data always
@@ -99,7 +102,7 @@ Partial Public Class Form1
             Loop
             If commBusy Then
                 MessageBox.Show(My.Resources.comm_err_timeout, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return False
+                Return commFail()
             End If
             ' ProgressBar1 runs from 0 to 1, so the label shows 0% or 50% before a block is sent
             ' and 100% after each acknowledged block.
@@ -109,7 +112,7 @@ Partial Public Class Form1
             ' Abort is checked only between blocks, so a block already sent is not interrupted.
             If ProgDialog.DialogResult = Windows.Forms.DialogResult.Abort Then
                 MessageBox.Show(formtitle & " " & My.Resources.title_data_abort, My.Resources.messagebox_infomation, MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Return False
+                Return commFail()
             End If
             blocknum = 16
             ' Block addresses carry no &H2000, unlike the "i" and "w" commands. For example,
@@ -139,7 +142,7 @@ Partial Public Class Form1
                 ret = False
                 Exit For
             End If
-            If rDATA(0) = &H45 Or rDATA(1) = &H31 Then
+            If rDATA(0) = &H45 And rDATA(1) = &H31 Then
                 MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ret = False
                 Exit For
@@ -164,7 +167,7 @@ Partial Public Class Form1
             End If
             ' Only the low 16 bits of that sum are compared with the four hex digits at reply
             ' positions 6 to 9.
-            If (temp And &HFFFF) <> Convert.ToInt32(Chr(rDATA(6)) & Chr(rDATA(7)) & Chr(rDATA(8)) & Chr(rDATA(9)), 16) Then
+            If Not Integer.TryParse(Chr(rDATA(6)) & Chr(rDATA(7)) & Chr(rDATA(8)) & Chr(rDATA(9)), Globalization.NumberStyles.AllowHexSpecifier, Nothing, check) OrElse (temp And &HFFFF) <> check Then
                 MessageBox.Show(My.Resources.comm_failure_checksum & vbLf & "CHECKSUM:" & temp & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ret = False
                 Exit For
@@ -198,8 +201,11 @@ Partial Public Class Form1
                     If bRet = False Or rLen <> 2 Then
                         MessageBox.Show(My.Resources.comm_failure_length & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ret = False
-                    ElseIf rDATA(0) = &H45 Or rDATA(1) = &H31 Then
+                    ElseIf rDATA(0) = &H45 And rDATA(1) = &H31 Then
                         MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        ret = False
+                    ElseIf rDATA(0) = &H45 And rDATA(1) = &H32 Then
+                        MessageBox.Show(My.Resources.comm_failure_send, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ret = False
                     ElseIf rDATA(0) <> &H57 Then
                         MessageBox.Show(My.Resources.comm_failure_format & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -227,29 +233,29 @@ Partial Public Class Form1
         Loop
         If commBusy Then
             MessageBox.Show(My.Resources.comm_err_timeout, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return False
+            Return commFail()
         End If
         ' The mode goes out as four hex digits. For example, mode 3 on socket 1 gives "m01:0003".
         wDATA = "m" & socketNo.ToString("D2") & ":" & Strings.Right("000" + Hex(mode), 4)
         dLen = Len(wDATA)
         If write_read_comm(10) = False Then
-            Return False
+            Return commFail()
         Else
             ' A failed read returns False without any message.
             If bRet = False Then
-                Return False
+                Return commFail()
             ElseIf rDATA(0) = &H45 And rDATA(1) = &H31 Then
                 MessageBox.Show(My.Resources.comm_socket_used, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return False
+                Return commFail()
             ElseIf rDATA(0) = &H45 And rDATA(1) = &H32 Then
                 MessageBox.Show(My.Resources.comm_failure_send, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return False
+                Return commFail()
             ElseIf rLen <> &HA Then
                 MessageBox.Show(My.Resources.comm_failure_length & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return False
+                Return commFail()
             ElseIf rDATA(0) <> &H4D Or rDATA(5) <> &H2C Then
                 MessageBox.Show(My.Resources.comm_failure_format & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return False
+                Return commFail()
             Else
                 ' The first digit group becomes nowMode and the second EEPROMMode. For example,
                 ' "0012" gives 18. Any character outside 0-9, A-F and a-f aborts and reports the
@@ -260,7 +266,7 @@ Partial Public Class Form1
                         nowMode = nowMode * 16 + Convert.ToInt32(Chr(rDATA(i)), 16)
                     Else
                         MessageBox.Show(My.Resources.comm_failure_char & vbLf & "Colum:" & i & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        Return False
+                        Return commFail()
                     End If
                 Next
                 EEPROMMode = 0
@@ -269,7 +275,7 @@ Partial Public Class Form1
                         EEPROMMode = EEPROMMode * 16 + Convert.ToInt32(Chr(rDATA(i)), 16)
                     Else
                         MessageBox.Show(My.Resources.comm_failure_char & vbLf & "Colum:" & i & vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        Return False
+                        Return commFail()
                     End If
                 Next
             End If
@@ -277,6 +283,15 @@ Partial Public Class Form1
         commUse = False
         Application.UseWaitCursor = False
         Return True
+    End Function
+
+    ' Ends a write that failed before its last step as that step ends it: the progress dialog
+    ' closes, polling resumes and the wait cursor goes.
+    Private Function commFail() As Boolean
+        ProgDialog.Close()
+        commUse = False
+        Application.UseWaitCursor = False
+        Return False
     End Function
 
     Function write_read_comm(ByVal receivelen As Integer)
@@ -317,6 +332,7 @@ Partial Public Class Form1
 
                     If ConnectToolStripMenuItem.Checked = False Then
                         'キャンセルボタンがクリックされたとき、またはエラーが発生したとき
+                        commBusy = False
                         Return False
                     End If
                 Else

@@ -382,8 +382,9 @@ Partial Public Class Form1
         Else
             PrintLine(TempFileNo, """Switch"",0")
         End If
-        ' Between is stored in the file with one decimal place.
-        PrintLine(TempFileNo, """Between""," & childFrm.accelpumpBetween.ToString("F1"))
+        ' Between is stored in the file with three decimal places, as the ECU keeps it in
+        ' thousandths.
+        PrintLine(TempFileNo, """Between""," & childFrm.accelpumpBetween.ToString("F3"))
 
         For th As Integer = 0 To 1
             Dim anstr As String = """" & "MAP" & CStr(th) & """"

@@ -74,6 +74,8 @@ Public Class Form16
         formTitleSet()
 
         Me.notchangeflag = False
+        ' The menu's handlers repaint the graph through submenu.
+        submenu = PictureBox1
         y_max = Convert.ToSingle(ModelSetting.SUBFORM_Y_MAX(datatype))
         y_min = Convert.ToSingle(ModelSetting.SUBFORM_Y_MIN(datatype))
         ' t_max is the index of the last column; e.g. SPDCOLUM of 17 gives t_max 16 and points 0

@@ -87,6 +87,8 @@ Public Class Form4
             Exit Sub
         End If
 
+        ' The button stays off while connecting, so a second click cannot open the port again.
+        Me.ConnectButton.Enabled = False
         Form1.CommName = Me.ComboBox1.Text
         Dim reg As New System.Text.RegularExpressions.Regex("COM\d+", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim m As System.Text.RegularExpressions.Match = reg.Match(Form1.CommName)
@@ -199,7 +201,7 @@ Public Class Form4
 
                 ' Scaled by 100, so "03.10" gives 310 and is accepted, while "03.11" gives 311 and
                 ' is rejected. "02.00" or higher turns on hasTemperature.
-                Dim version As Integer = System.Convert.ToInt32(Decimal.Parse(Chr(Form1.rDATA(2)) & Chr(Form1.rDATA(3)) & Chr(Form1.rDATA(4)) & Chr(Form1.rDATA(5)) & Chr(Form1.rDATA(6))) * 100)
+                Dim version As Integer = System.Convert.ToInt32(Decimal.Parse(Chr(Form1.rDATA(2)) & Chr(Form1.rDATA(3)) & Chr(Form1.rDATA(4)) & Chr(Form1.rDATA(5)) & Chr(Form1.rDATA(6)), Globalization.CultureInfo.InvariantCulture) * 100)
                 If version > 310 Then
                     errmessage = My.Resources.comm_ignore_version
                 Else
@@ -253,6 +255,7 @@ errend:
             MessageBox.Show(errmessage, "Connect Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             CloseHandle(Form1.hComm)
             Form1.hComm = 0
+            Me.ConnectButton.Enabled = True
 
         Else
             Form1.ConnectToolStripMenuItem.Checked = True

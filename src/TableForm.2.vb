@@ -157,8 +157,9 @@ Partial Public Class TableForm
             If (e.PaintParts And DataGridViewPaintParts.Background) = _
                 DataGridViewPaintParts.Background Then
                 '背景色を自分で描画する
-                e.Graphics.FillRectangle( _
-                    New SolidBrush(e.CellStyle.BackColor), e.CellBounds)
+                Using brush As New SolidBrush(e.CellStyle.BackColor)
+                    e.Graphics.FillRectangle(brush, e.CellBounds)
+                End Using
                 '選択されている時は目的の色（テーブルセル選択色）で塗る
                 If (e.PaintParts And DataGridViewPaintParts.SelectionBackground) = _
                     DataGridViewPaintParts.SelectionBackground AndAlso _
@@ -168,11 +169,13 @@ Partial Public Class TableForm
                     ' a selection colour, so the cell keeps its own BackColor. For a 60x20 cell at
                     ' (0,0), the frame is drawn at (1,1), 57x17 in size, and stays inside the cell
                     ' bounds.
-                    e.Graphics.DrawRectangle(New Pen(Appsetting.tableSelectColor, 2), _
+                    Using pen As New Pen(Appsetting.tableSelectColor, 2)
+                        e.Graphics.DrawRectangle(pen, _
                             e.CellBounds.X + 1, _
                             e.CellBounds.Y + 1, _
                             e.CellBounds.Width - 3, _
                             e.CellBounds.Height - 3)
+                    End Using
                 End If
                 'セルの中身以外を描画する
                 Dim paintParts As DataGridViewPaintParts = _

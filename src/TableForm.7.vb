@@ -12,7 +12,8 @@ Partial Public Class TableForm
         ' This suppresses the chart refresh in SelectionChanged for each cell written. The chart
         ' is redrawn once at the end.
         refreshDisable = True
-        For x = 0 To Appsetting.SPDCOLUM(dataType) - 1
+        ' Columns are taken from the right, so a selected column shifted into x is never skipped.
+        For x = Appsetting.SPDCOLUM(dataType) - 1 To 0 Step -1
             If Select_Col(x) Then
                 For cx = x To (Appsetting.SPDCOLUM(dataType) - 1 - 1)
                     For row = 0 To 20
@@ -381,6 +382,7 @@ Partial Public Class TableForm
             ' stays on one line.
             CommentToolStripStatusLabel.Text = Strings.Left(comment.Replace(vbCr, ""), 20)
         End If
+        p.Dispose()
     End Sub
 
     Private Sub ZoomInToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZoomInToolStripButton.Click
@@ -498,6 +500,7 @@ Partial Public Class TableForm
         Dim controller As Drawing.Printing.PrintController = pd.PrintController
         ppd.ShowDialog()
         pd.PrintController = controller
+        ppd.Dispose()
     End Sub
 
     Private Sub PrintPToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintPToolStripMenuItem.Click

@@ -49,6 +49,7 @@ Partial Public Class TableForm
         ' "00000" measures 40 units and SPDCOLUM is 17, table_W is 40 * 18 = 720. Sizes step down
         ' by 0.1 point; if nothing fits, the last font tried, near 1 point, is kept.
         Do
+            font.Dispose()
             font = New Font("Calibri", tmpFactor)
             Dim strSize As SizeF = e.Graphics.MeasureString("00000", font)
             table_W = strSize.Width * (1 + Appsetting.SPDCOLUM(dataType))
@@ -106,6 +107,8 @@ Partial Public Class TableForm
 
             x1 = x2
             x2 = x1 + cellWidth
+            pen.Dispose()
+            brush.Dispose()
         Next
 
         topx += cellHeight
@@ -137,6 +140,7 @@ Partial Public Class TableForm
             For i As Integer = selectStartColumn To selectEndColumn
                 ' The fill colour follows the cell value through igtocolor, so the printout
                 ' carries the same shading scale.
+                brush.Dispose()
                 brush = New SolidBrush(Appsetting.igtocolor(grid(i, j).Value, Appsetting.graphColor_saturation, dataType))
                 points = New Point(3) {}
                 points(0) = New Point(x1, topx)
@@ -159,6 +163,8 @@ Partial Public Class TableForm
                 x1 = x2
                 x2 = x1 + cellWidth
             Next
+            pen.Dispose()
+            brush.Dispose()
 
             topx += cellHeight
         Next

@@ -114,7 +114,7 @@ Public Class Ecu
         Return Word(&H2000 + bank * &H800 + (row * 32 + column) * 2)
     End Function
 
-    Public Function Answer(ByVal command As String) As String
+    Public Overridable Function Answer(ByVal command As String) As String
         Dim number As String = command.Substring(1, 2)
         If command(0) = "v"c Then
             ' The sign-on reply is always 30 bytes, an error one too.

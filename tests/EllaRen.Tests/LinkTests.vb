@@ -4,7 +4,17 @@ Public Class LinkTests
         Ui.Run(Sub()
                    Ui.NewEcu()
                    Ui.Ecu.Rpm = 4200
-                   Ui.Connect()
+                   Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE") ' a comma for the decimal point
+                   Ui.OnShown(Of Form4)(Sub(f)
+                                            ' a second click while the first connect runs
+                                            f.BeginInvoke(New Action(Sub() If f.ConnectButton.Enabled Then f.ConnectButton.PerformClick()))
+                                            f.ConnectButton.PerformClick()
+                                            f.Close()
+                                        End Sub)
+                   Ui.Main.Connect()
+                   Threading.Thread.CurrentThread.CurrentCulture = culture
+                   Assert.Empty(Ui.Messages)
                    Assert.True(Ui.Main.ConnectToolStripMenuItem.Checked)
                    Assert.Equal(R.status_connect_connect, Ui.Main.ConnectToolStripStatusLabel.Text)
                    Assert.True(Ui.Main.ReadToolStripMenuItem.Enabled)
@@ -40,6 +50,20 @@ Public Class LinkTests
                    Ui.Connect()
                    Assert.False(Ui.Main.ConnectToolStripMenuItem.Checked)
                    Assert.Contains(R.ResourceManager.GetString(message), Ui.Messages)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub A_reply_that_never_comes_offers_a_reconnect()
+        Ui.Run(Sub()
+                   Ui.NewEcu()
+                   Ui.Connect()
+                   Ui.Ecu.Fault("R"c, Function(r) "")
+                   Ui.Answer(DialogResult.Retry)
+                   Ui.OnShown(Of Form4)(Sub(f) f.Close()) ' the reconnect is given up
+                   Assert.False(Ui.Main.readMap1(2))
+                   Assert.Equal({R.comm_err}, Ui.Messages)
+                   Assert.False(Ui.Main.commBusy Or Ui.Main.commUse)
                End Sub)
     End Sub
 

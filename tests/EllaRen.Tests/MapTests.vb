@@ -85,6 +85,11 @@ Public Class MapTests
                    Assert.False(Ui.Main.readMap1(2))
                    Assert.StartsWith(R.comm_failure_num, Ui.Messages.Single())
                    Assert.Empty(Ui.Children(Of TableForm)())
+                   Ui.Ecu.Fault("R"c, Function(r) r.Substring(0, 70) & "ZZZZ")
+                   Ui.Messages.Clear()
+                   Assert.False(Ui.Main.readMap1(2))
+                   Assert.StartsWith(R.comm_failure_checksum, Ui.Messages.Single())
+                   Assert.False(Ui.Main.commUse)
                End Sub)
     End Sub
 

@@ -71,7 +71,7 @@ Public Class PumpTests
                    Ui.SaveAs(file)
                    pump.SaveAsToolStripButton.PerformClick()
                    Dim lines As String() = IO.File.ReadAllLines(file & ".egp")
-                   Assert.Equal({"""Switch"",1", """Between"",0.3"}, lines.Skip(5).Take(2).ToArray())
+                   Assert.Equal({"""Switch"",1", """Between"",0.250"}, lines.Skip(5).Take(2).ToArray())
                    Assert.StartsWith("""MAP1"",1000.0,1001.0", lines(8))
                    Assert.True(pump.saveFlag)
                    pump.SwitchCheckBox.Checked = False

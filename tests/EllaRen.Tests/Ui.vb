@@ -10,7 +10,7 @@ Imports System.Threading
 Public Module Ui
     Public Const EcuPort As Integer = 50311
     Public ReadOnly Messages As New List(Of String)
-    Public Ecu As EcuStandIn.Ecu
+    Public Ecu As TestEcu
 
     Private ReadOnly work As New BlockingCollection(Of Action)
     Private ReadOnly handlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
@@ -157,7 +157,7 @@ Public Module Ui
     Public Sub NewEcu(Optional ByVal password As String = "")
         If Main.ConnectToolStripMenuItem.Checked Then Main.Disconnect()
         If Ecu IsNot Nothing Then Ecu.Stop()
-        Ecu = New EcuStandIn.Ecu
+        Ecu = New TestEcu
         Ecu.Port = EcuPort
         Ecu.Password = password
         Ecu.Start()
@@ -187,3 +187,25 @@ Public Module Ui
         handlers.Clear()
     End Sub
 End Module
+
+''' <summary>The ECU stand-in, whose next reply that starts with a given letter can be changed.</summary>
+Public Class TestEcu
+    Inherits EcuStandIn.Ecu
+    Private ReadOnly faults As New Dictionary(Of Char, Func(Of String, String))
+
+    Public Sub Fault(ByVal letter As Char, ByVal change As Func(Of String, String))
+        SyncLock faults
+            faults(letter) = change
+        End SyncLock
+    End Sub
+
+    Public Overrides Function Answer(ByVal command As String) As String
+        Dim reply As String = MyBase.Answer(command)
+        SyncLock faults
+            If reply = "" OrElse Not faults.ContainsKey(reply(0)) Then Return reply
+            Dim change As Func(Of String, String) = faults(reply(0))
+            faults.Remove(reply(0))
+            Return change(reply)
+        End SyncLock
+    End Function
+End Class
