@@ -173,9 +173,8 @@ Partial Public Class Form1
                     ret = False
                     Exit For
                 ElseIf rDATA(0) = 69 And rDATA(1) = 50 Then
-                    MessageBox.Show(My.Resources.comm_failure_send _
-                        & Constants.vbLf & "DATA:" & System.Text.Encoding.GetEncoding(932).GetString(rDATA) & Constants.vbLf + Constants.vbLf _
-                        , My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(My.Resources.comm_failure_send,
+                        My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ret = False
                     Exit For
                 ElseIf rDATA(0) = 87 And Chr(rDATA(1)) & Chr(rDATA(2)) & Chr(rDATA(3)) & Chr(rDATA(4)) = Strings.Right("000" & Hex(&H2400), 4) Then
