@@ -95,7 +95,7 @@ Partial Public Class Form1
             If ConnectToolStripMenuItem.Checked = False Then Return False
         End If
 
-        Dim Writename As String
+        Dim version As String
 
         'FO0-1   FF2-3   FO4-5
         '32*21                                 byte*2
@@ -103,17 +103,16 @@ Partial Public Class Form1
 
         '32                                      byte*2
         Dim subdata1(SPDCOLUM(dtype)) As Decimal
-        Dim sss As String
 
         ' 32                                  byte
+        Dim model As String
         Dim writedate As String
-        Dim title As String
-        Dim comment As String
+        Dim typestring As String
 
-        Dim writeinfo As String
+        Dim filename As String
 
         ' 256                               byte
-        Dim writeabort As String
+        Dim comment As String
 
         '----SUB etc.
         If SPDCOLUM(dtype) > 32 Then
@@ -195,34 +194,28 @@ Partial Public Class Form1
         ' Text fields sit at fixed offsets with fixed lengths (32, 32, 32, 32, 128, 256).
         ' Trim(Chr(0)) strips NUL padding from both ends, and trailing spaces are removed when the
         ' form is created.
-        sss = ByteToString(&H600, 32)
-        Writename = sss.Trim(Chr(0))
+        version = ByteToString(&H600, 32).Trim(Chr(0))
 
-        sss = ByteToString(&H620, 32)
-        writedate = sss.Trim(Chr(0))
+        model = ByteToString(&H620, 32).Trim(Chr(0))
 
-        sss = ByteToString(&H640, 32)
-        title = sss.Trim(Chr(0))
+        writedate = ByteToString(&H640, 32).Trim(Chr(0))
 
-        sss = ByteToString(&H660, 32)
-        comment = sss.Trim(Chr(0))
+        typestring = ByteToString(&H660, 32).Trim(Chr(0))
 
-        sss = ByteToString(&H680, 128)
-        writeinfo = sss.Trim(Chr(0))
+        filename = ByteToString(&H680, 128).Trim(Chr(0))
 
-        sss = ByteToString(&H700, 256)
-        writeabort = sss.Trim(Chr(0))
+        comment = ByteToString(&H700, 256).Trim(Chr(0))
 
         tableForm_Create(fueldata, subdata1, _
                          dtype, _
-                         comment.TrimEnd(), _
-                         writeinfo.TrimEnd(), _
+                         typestring.TrimEnd(), _
+                         filename.TrimEnd(), _
                          "", _
-                         title.TrimEnd(), _
-                         "", _
-                         Writename.TrimEnd(), _
                          writedate.TrimEnd(), _
-                         writeabort.TrimEnd())
+                         "", _
+                         version.TrimEnd(), _
+                         model.TrimEnd(), _
+                         comment.TrimEnd())
 
         Return True
     End Function
@@ -244,15 +237,13 @@ Partial Public Class Form1
         Dim accelpumpSwitch As Boolean
         Dim accelpumpBetween As Decimal
 
-        Dim Writename As String
+        Dim version As String
+        Dim model As String
         Dim writedate As String
-        Dim title As String
+        Dim typestring As String
+
+        Dim filename As String
         Dim comment As String
-
-        Dim writeinfo As String
-        Dim writeabort As String
-
-        Dim ss1 As String
 
         If readdata(My.Resources.title_data_read, PUMP_BANK) = False Then Return False
 
@@ -293,33 +284,27 @@ Partial Public Class Form1
         Next
 
 
-        ss1 = ByteToString(&H600, 32)
-        Writename = ss1.Trim(Chr(0))
+        version = ByteToString(&H600, 32).Trim(Chr(0))
 
-        ss1 = ByteToString(&H620, 32)
-        writedate = ss1.Trim(Chr(0))
+        model = ByteToString(&H620, 32).Trim(Chr(0))
 
-        ss1 = ByteToString(&H640, 32)
-        title = ss1.Trim(Chr(0))
+        writedate = ByteToString(&H640, 32).Trim(Chr(0))
 
-        ss1 = ByteToString(&H660, 32)
-        comment = ss1.Trim(Chr(0))
+        typestring = ByteToString(&H660, 32).Trim(Chr(0))
 
-        ss1 = ByteToString(&H680, 128)
-        writeinfo = ss1.Trim(Chr(0))
+        filename = ByteToString(&H680, 128).Trim(Chr(0))
 
-        ss1 = ByteToString(&H700, 256)
-        writeabort = ss1.Trim(Chr(0))
+        comment = ByteToString(&H700, 256).Trim(Chr(0))
 
         pumpForm_Create(pumpdata, accelpumpSwitch, accelpumpBetween, _
-                        comment.TrimEnd(), _
-                        writeinfo.TrimEnd(), _
+                        typestring.TrimEnd(), _
+                        filename.TrimEnd(), _
                         "", _
-                        title.TrimEnd(), _
-                        "", _
-                        Writename.TrimEnd(), _
                         writedate.TrimEnd(), _
-                        writeabort.TrimEnd())
+                        "", _
+                        version.TrimEnd(), _
+                        model.TrimEnd(), _
+                        comment.TrimEnd())
 
         Return True
     End Function

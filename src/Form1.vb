@@ -483,28 +483,20 @@ Partial Public Class Form1
             End If
         End If
 
-        '	読込データセット用テンポラリ
-        Dim tmpString As String
-        Dim tmpString2 As String
-        Dim tmpString3 As String
-        Dim tmpString4 As String
-        Dim tmpString5 As String
-        Dim tmpString6 As String
-
         '	readTempへCPUに書き込まれたデータを所定の場所から読み込む
         Dim i As Integer
 
         'データ複数
-        Dim datatype As Integer()
+        Dim banks As Integer()
 
         '読込準備
-        datatype = {MAP_BANK(0), 0, &H4}
+        banks = {MAP_BANK(0), 0, PUMP_BANK}
         ' Three banks are read in this order, and confirm_* entries 0 to 2 follow it, so each of
         ' those arrays needs at least three entries.
         If appMode Then
-            datatype(1) = MAP_BANK(2)
+            banks(1) = MAP_BANK(2)
         Else
-            datatype(1) = MAP_BANK(3)
+            banks(1) = MAP_BANK(3)
         End If
 
 
@@ -512,28 +504,22 @@ Partial Public Class Form1
         For i = 0 To 2
             ' Each read replaces readTemp, so each bank's strings are copied before the next read.
             ' A failed read ends without the dialog, after earlier entries were already replaced.
-            If readdata(My.Resources.title_data_read, {datatype(i)}) = False Then
+            If readdata(My.Resources.title_data_read, {banks(i)}) = False Then
                 Exit Sub
             End If
             '		確認バックアップに書き込んでおく
-            tmpString = ByteToString(&H600, &H20).Trim(ControlChars.NullChar)
             ' NUL is trimmed from both ends and then trailing whitespace, which also drops spaces
             ' made from &HFF pairs.
-            confirm_version(i) = tmpString.TrimEnd()
-            tmpString2 = ByteToString(&H620, &H20).Trim(ControlChars.NullChar)
-            confirm_model(i) = tmpString2.TrimEnd()
+            confirm_version(i) = ByteToString(&H600, &H20).Trim(ControlChars.NullChar).TrimEnd()
+            confirm_model(i) = ByteToString(&H620, &H20).Trim(ControlChars.NullChar).TrimEnd()
 
-            tmpString3 = ByteToString(&H640, &H20).Trim(ControlChars.NullChar)
-            confirm_writedate(i) = tmpString3.TrimEnd()
+            confirm_writedate(i) = ByteToString(&H640, &H20).Trim(ControlChars.NullChar).TrimEnd()
 
-            tmpString4 = ByteToString(&H660, &H20).Trim(ControlChars.NullChar)
-            confirm_datatypestr(i) = tmpString4.TrimEnd()
+            confirm_datatypestr(i) = ByteToString(&H660, &H20).Trim(ControlChars.NullChar).TrimEnd()
 
-            tmpString5 = ByteToString(&H680, &H80).Trim(ControlChars.NullChar)
-            confirm_filename(i) = tmpString5.TrimEnd()
+            confirm_filename(i) = ByteToString(&H680, &H80).Trim(ControlChars.NullChar).TrimEnd()
 
-            tmpString6 = ByteToString(&H700, &H100).Trim(ControlChars.NullChar)
-            confirm_comment(i) = tmpString6.TrimEnd()
+            confirm_comment(i) = ByteToString(&H700, &H100).Trim(ControlChars.NullChar).TrimEnd()
         Next
 
         Dim Dialog6F As New Dialog6

@@ -249,9 +249,9 @@ errend:
         If Not errmessage = "" Then
             ' On any failure the controller is sent "q" plus the same two-digit number. The handle
             ' is closed and reset to 0, so a later attempt starts from a closed port.
-            Dim anser As String = "q" + Form1.socketNo.ToString("D2")
-            Dim anser_len As Integer = anser.Length
-            Form1.bRet = WriteFile(Form1.hComm, anser, anser_len, Form1.wLen, IntPtr.Zero)
+            Dim qData As String = "q" + Form1.socketNo.ToString("D2")
+            Dim q_len As Integer = qData.Length
+            Form1.bRet = WriteFile(Form1.hComm, qData, q_len, Form1.wLen, IntPtr.Zero)
             MessageBox.Show(errmessage, "Connect Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             CloseHandle(Form1.hComm)
             Form1.hComm = 0

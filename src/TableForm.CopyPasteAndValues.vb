@@ -69,7 +69,7 @@ Partial Public Class TableForm
         Dim select_all_colum As Integer = 0
         Dim buf_line As String()
         Dim i, j As Object
-        Dim line_max, colum_max, colum_count, rl, cl As Integer
+        Dim line_max, colum_max, colum_count, pasteCol, pasteRow As Integer
         Dim select_count_row, select_count_colum As Integer
         Dim buf_linetext As String
         Dim buf_coltext As String()
@@ -107,19 +107,19 @@ Partial Public Class TableForm
             End If
 
             'ペースト開始位置を取得
-            rl = -1
-            cl = 0
+            pasteCol = -1
+            pasteRow = 0
             ' Scans rows 0 to 20, then columns, so the anchor is the top-most selected row and its
-            ' left-most selected cell. rl holds the column index and cl the row index.
+            ' left-most selected cell.
             For j = 0 To 20
                 For i = 0 To Appsetting.SPDCOLUM(dataType) - 1
                     If table.Item(i, j).selected Then
-                        rl = i
-                        cl = j
+                        pasteCol = i
+                        pasteRow = j
                         Exit For
                     End If
                 Next
-                If rl >= 0 Then
+                If pasteCol >= 0 Then
                     Exit For
                 End If
             Next
@@ -234,9 +234,9 @@ Partial Public Class TableForm
 
                             ' Rectangular paste anchored at the first selected cell; values that
                             ' would land past the last column or row 20 are dropped.
-                            If (rl + colum_max <= Appsetting.SPDCOLUM(dataType) - 1) And (cl + line_max <= 20) Then
-                                table(rl + colum_max, cl + line_max).Value = buf_decimal
-                                table(rl + colum_max, cl + line_max).Style.BackColor = Appsetting.igtocolor(buf_decimal, Appsetting.tableColor_saturation, dataType)
+                            If (pasteCol + colum_max <= Appsetting.SPDCOLUM(dataType) - 1) And (pasteRow + line_max <= 20) Then
+                                table(pasteCol + colum_max, pasteRow + line_max).Value = buf_decimal
+                                table(pasteCol + colum_max, pasteRow + line_max).Style.BackColor = Appsetting.igtocolor(buf_decimal, Appsetting.tableColor_saturation, dataType)
                             End If
                         End If
                     End If
@@ -252,7 +252,7 @@ Partial Public Class TableForm
 
         Else 'シングルセルを選択している場合
 
-            cl = table.CurrentCell.RowIndex
+            pasteRow = table.CurrentCell.RowIndex
 
             For Each bufline In buf_line
 
@@ -264,7 +264,7 @@ Partial Public Class TableForm
                     MessageBox.Show(My.Resources.paste_notcolum, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
-                Dim dataGridViewRow As DataGridViewRow = table.Rows(cl)
+                Dim dataGridViewRow As DataGridViewRow = table.Rows(pasteRow)
 
                 ' Only the first field must parse. Later fields that fail to parse are written as
                 ' 0 without clamping.
@@ -276,9 +276,9 @@ Partial Public Class TableForm
 
                     refreshDisable = True
 
-                    For rl = 0 To dataGridViewRow.Cells.Count - 1
+                    For pasteCol = 0 To dataGridViewRow.Cells.Count - 1
 
-                        If Decimal.TryParse(buf_coltext(rl), Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowExponent, Nothing, buf_decimal) Then
+                        If Decimal.TryParse(buf_coltext(pasteCol), Globalization.NumberStyles.AllowLeadingWhite Or Globalization.NumberStyles.AllowTrailingWhite Or Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowThousands Or Globalization.NumberStyles.AllowExponent, Nothing, buf_decimal) Then
 
                             If buf_decimal < ModelSetting.VALUE_MIN(dataType) Then
                                 buf_decimal = ModelSetting.VALUE_MIN(dataType)
@@ -289,16 +289,16 @@ Partial Public Class TableForm
                         Else
                             buf_decimal = 0
                         End If
-                        dataGridViewRow.Cells(rl).Value = buf_decimal
-                        dataGridViewRow.Cells(rl).Style.BackColor = Appsetting.igtocolor(buf_decimal, Appsetting.tableColor_saturation, dataType)
+                        dataGridViewRow.Cells(pasteCol).Value = buf_decimal
+                        dataGridViewRow.Cells(pasteCol).Style.BackColor = Appsetting.igtocolor(buf_decimal, Appsetting.tableColor_saturation, dataType)
                     Next
 
                     refreshDisable = False
 
                     ' Lines fill rows downward from the current row, and pasting stops at the last
                     ' row.
-                    cl = cl + 1
-                    If (cl >= table.RowCount) Then
+                    pasteRow = pasteRow + 1
+                    If (pasteRow >= table.RowCount) Then
                         Exit For
                     End If
 

@@ -8,24 +8,21 @@ Partial Public Class TableForm
     '****************************************************************************
 
     Private Sub TableForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim moduleinfo As Reflection.PropertyInfo
-        Dim Control As Type = GetType(DataGridView)
         ' DoubleBuffered is protected on Control, so reflection is the only way to switch it on
         ' for this grid instance. It is applied further down and cuts flicker when many coloured
         ' cells repaint.
-        Dim PropertyInfo As Reflection.PropertyInfo = Control.GetProperty("DoubleBuffered", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        Dim toukei As Single
-        Dim toua As Single
-        Dim toub As Single
-        Dim tousa As Single
-        Dim ijisyokiti As Integer
-        Dim toumei As Integer
+        Dim doubleBufferedProperty As Reflection.PropertyInfo = GetType(DataGridView).GetProperty("DoubleBuffered", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim gridLeft As Single
+        Dim gridTop As Single
+        Dim gridWidth As Single
+        Dim gridHeight As Single
+        Dim columnRpm As Integer
+        Dim rowThrottle As Integer
         Dim x As Integer
         Dim y As Integer
         Dim z As Integer
         Dim dgvc As DataGridViewColumn
         Dim dgvr As DataGridViewRow
-        Dim smalliconform As System.Drawing.Icon
 
         tableUndoHistory = 0    'tableUNDO履歴
         tableRedoHistory = 0    'tableUNDO履歴
@@ -94,18 +91,15 @@ Partial Public Class TableForm
             AddHandler DataGridViewUserControl1.SelectionChanged, AddressOf DataGridViewUserControl1_SelectionChanged
         End With
         'データグリッドビューにパラメータを渡す
-        moduleinfo = PropertyInfo
-        ' Must run while moduleinfo still holds the non-public DoubleBuffered property read from
-        ' the DataGridView type.
-        moduleinfo.SetValue(DataGridViewUserControl1, True, Nothing)
-        toukei = 0
-        toua = ToolStrip1.Height
-        toub = Me.ClientSize.Width
+        doubleBufferedProperty.SetValue(DataGridViewUserControl1, True, Nothing)
+        gridLeft = 0
+        gridTop = ToolStrip1.Height
+        gridWidth = Me.ClientSize.Width
         ' The grid fills the space between the tool strip and the status strip. It starts at x =
         ' 0, y = ToolStrip1.Height and takes the full client width.
-        tousa = Me.ClientSize.Height - ToolStrip1.Height - StatusStrip1.Height
-        Me.DataGridViewUserControl1.Location = New System.Drawing.Point(toukei, toua)
-        Me.DataGridViewUserControl1.Size = New System.Drawing.Size(toub, tousa)
+        gridHeight = Me.ClientSize.Height - ToolStrip1.Height - StatusStrip1.Height
+        Me.DataGridViewUserControl1.Location = New System.Drawing.Point(gridLeft, gridTop)
+        Me.DataGridViewUserControl1.Size = New System.Drawing.Size(gridWidth, gridHeight)
         Me.Controls.Add(DataGridViewUserControl1)
         CType(DataGridViewUserControl1, System.ComponentModel.ISupportInitialize).EndInit()
 
@@ -133,8 +127,7 @@ Partial Public Class TableForm
             DwellToolStripButton.Visible = False
         End If
 
-        smalliconform = CType(EllaRen.Appsetting.FormIcon(dataType), System.Drawing.Icon)
-        Me.Icon = smalliconform
+        Me.Icon = Appsetting.FormIcon(dataType)
 
         formTitleSet()
         editMenuSet()
@@ -206,7 +199,7 @@ Partial Public Class TableForm
             ReDim Select_Col(Appsetting.SPDCOLUM(dataType))
             ReDim Select_Row(20)
             '列ヘッダーに項目名を設定。
-            ijisyokiti = 0
+            columnRpm = 0
             For Each dgvc In .Columns
                 'tableformのcell右寄せ
                 dgvc.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
@@ -215,19 +208,19 @@ Partial Public Class TableForm
                 dgvc.SortMode = DataGridViewColumnSortMode.NotSortable
                 ' Column k is headed k * SPDRESOLUTION. With a resolution of 500 the headers read
                 ' 0, 500, 1000 and so on.
-                dgvc.HeaderText = ijisyokiti
-                dgvc.Name = ijisyokiti
+                dgvc.HeaderText = columnRpm
+                dgvc.Name = columnRpm
                 dgvc.Width = 45
                 dgvc.Frozen = False
-                ijisyokiti = ijisyokiti + Appsetting.SPDRESOLUTION(dataType)
+                columnRpm = columnRpm + Appsetting.SPDRESOLUTION(dataType)
             Next
             '行ヘッダーに項目名を設定。
-            toumei = 100
+            rowThrottle = 100
             For Each dgvr In .Rows
                 ' Right-padding to four characters lines up the labels: "100%", " 95%", "  5%", "
                 ' 0%".
-                dgvr.HeaderCell.Value = Strings.Right("   " & toumei & "%", 4)
-                toumei = toumei - 5
+                dgvr.HeaderCell.Value = Strings.Right("   " & rowThrottle & "%", 4)
+                rowThrottle = rowThrottle - 5
             Next
             '列名が中央寄せで表示されしまうのを避けるため再表示
             .Invalidate()

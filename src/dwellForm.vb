@@ -75,15 +75,15 @@ Public Class dwellForm
         ReDim Marker_Select(t_max + 1)
 
         'Inc Decメニュー作成
-        Dim countd() As String = DirectCast(SUB_INCREASEMENU_VALUE(datatype), String())
+        Dim incvalues() As String = DirectCast(SUB_INCREASEMENU_VALUE(datatype), String())
         Dim decvalues() As String = DirectCast(SUB_DECREASEMENU_VALUE(datatype), String())
         '増加
         Dim createmenu1 As New ToolStripMenuItem
         createmenu1.Text = SUB_INCREASEMENU_TEXT(datatype)
         ContextMenuStrip1.Items.Add(createmenu1)
-        For i As Integer = 0 To countd.Count - 1
+        For i As Integer = 0 To incvalues.Count - 1
             Dim submenu3 As New ToolStripMenuItem
-            submenu3.Text = countd(i)
+            submenu3.Text = incvalues(i)
             AddHandler submenu3.Click, AddressOf Me.IncreseToolStripMenuItem_Click
             createmenu1.DropDownItems.Add(submenu3)
         Next
