@@ -39,7 +39,7 @@ Partial Public Class Form1
         Application.UseWaitCursor = True
         ProgDialog.Label2.Text = formtitle & My.Resources.title_data_ing
         ProgDialog.ProgressBar1.Minimum = 0
-        ProgDialog.ProgressBar1.Maximum = (2048 - 1) * banks.Count
+        ProgDialog.ProgressBar1.Maximum = (FLASHBLOCKSIZE - 1) * banks.Count
         i = 0
         ProgDialog.ProgressBar1.Value = 0
         AddOwnedForm(ProgDialog)
@@ -55,7 +55,7 @@ Partial Public Class Form1
             '
             'データ部[70]～[73]がサムなので、
 
-            For n = 0 To (2048 - 1) Step 32
+            For n = 0 To (FLASHBLOCKSIZE - 1) Step 32
                 ' i counts bytes read across all banks, so it drives both the progress bar and the
                 ' readTemp offset.
                 ProgDialog.ProgressBar1.Value = i
@@ -85,7 +85,7 @@ Partial Public Class Form1
                 End If
 
                 '送信文字列を作る
-                wDATA = "r" & socketNo.ToString("D2") & ":" & Microsoft.VisualBasic.Right("000" & Hex((n) + 8192 + (2048 * selectedBank)), 4)
+                wDATA = "r" & socketNo.ToString("D2") & ":" & Microsoft.VisualBasic.Right("000" & Hex((n) + 8192 + (FLASHBLOCKSIZE * selectedBank)), 4)
                 dLen = Len(wDATA)
 
                 '送受信
@@ -121,7 +121,7 @@ Partial Public Class Form1
                 End If
 
                 'プロトコル確認
-                If Not (rDATA(0) = Asc("R")) Or Not Chr(rDATA(1)) & Chr(rDATA(2)) & Chr(rDATA(3)) & Chr(rDATA(4)) = Microsoft.VisualBasic.Right("000" & Hex((n) + 8192 + (2048 * selectedBank)), 4) Or Not rDATA(5) = Asc(":") Then
+                If Not (rDATA(0) = Asc("R")) Or Not Chr(rDATA(1)) & Chr(rDATA(2)) & Chr(rDATA(3)) & Chr(rDATA(4)) = Microsoft.VisualBasic.Right("000" & Hex((n) + 8192 + (FLASHBLOCKSIZE * selectedBank)), 4) Or Not rDATA(5) = Asc(":") Then
                     MessageBox.Show(My.Resources.comm_failure_format & vbLf & "DATA:" & Encoding.GetEncoding(932).GetString(rDATA) & vbLf & vbLf, My.Resources.messagebox_error, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     return_value = False
                     Exit For

@@ -21,7 +21,7 @@ Partial Public Class Form1
         ' The title is the part of the path after the last backslash. If there is no backslash,
         ' LastIndexOf returns -1 and the whole string is used.
         Tempstring1 = filenames.ToString.Substring(filenames.ToString.LastIndexOf("\") + 1)
-        PrintLine(TempFileNo, """Version"",""Enigma"",""2.0"",""CYGNUS_SED8J"",""" & DATATYPE_CONST(childFrm.dataType) & Chr(34))
+        PrintLine(TempFileNo, """Version"",""" & DATAFILENAME & """,""" & DATAFILEVER & """,""" & DATAMODEL & """,""" & DATATYPE_CONST(childFrm.dataType) & Chr(34))
         PrintLine(TempFileNo, """WriteDate""," + Chr(34) & childFrm.writedate & Chr(34))
         ' Savedate is set before it is written, so the form holds the same timestamp that goes
         ' into the file.
@@ -133,8 +133,8 @@ Partial Public Class Form1
                 Else
                     ' Columns from 32 up come from a second block that starts at byte 2048 and has
                     ' the same layout. For example, th=0, spcol=33 reads bytes 2050 and 2051.
-                    data_temp = readTemp(((th * 32 + spcol - 32) * 2) + 0 + 2048) * 256 + _
-                                readTemp(((th * 32 + spcol - 32) * 2) + 1 + 2048)
+                    data_temp = readTemp(((th * 32 + spcol - 32) * 2) + 0 + FLASHBLOCKSIZE) * 256 + _
+                                readTemp(((th * 32 + spcol - 32) * 2) + 1 + FLASHBLOCKSIZE)
                 End If
 
                 'signed ‚Ì‚Æ‚«
@@ -355,7 +355,7 @@ Partial Public Class Form1
         FileOpen(TempFileNo, filenames, OpenMode.Output)
 
         Tempstring1 = filenames.ToString.Substring(filenames.ToString.LastIndexOf("\") + 1)
-        PrintLine(TempFileNo, """Version"",""Enigma"",""2.0"",""CYGNUS_SED8J"",""ACCELPUMP""")
+        PrintLine(TempFileNo, """Version"",""" & DATAFILENAME & """,""" & DATAFILEVER & """,""" & DATAMODEL & """,""" & DATATYPE_ACCELPUMP & Chr(34))
         PrintLine(TempFileNo, """WriteDate""," + Chr(34) & childFrm.writedate & Chr(34))
         childFrm.savedate = DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss")
         PrintLine(TempFileNo, """SaveDate""," + Chr(34) & childFrm.savedate & Chr(34))

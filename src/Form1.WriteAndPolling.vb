@@ -297,7 +297,7 @@ Partial Public Class Form1
     Function write_read_comm(ByVal receivelen As Integer)
         ' commBusy marks the port as in use, so Timer1_Tick skips its poll and writers wait on it.
         commBusy = True
-        bRet = PurgeComm(hComm, 15) 'バッファクリア
+        bRet = PurgeComm(hComm, PURGE_TXABORT Or PURGE_RXABORT Or PURGE_TXCLEAR Or PURGE_RXCLEAR) 'バッファクリア
         For retry = 0 To 10
             rLen = 0
             bRet = WriteFile(hComm, wDATA, dLen, wLen, IntPtr.Zero) 'ECUに書き込み

@@ -62,7 +62,7 @@ Partial Public Class Form1
                 ' Record command: b, two-digit socket, 4-hex offset, 2-hex length, then 32 hex
                 ' digits of data. For example, socket 3 at offset 20 hex gives "b03:0020:10:"
                 ' followed by the data.
-                wDATA = "b" & CStr(socketNo.ToString("D2")) & ":" & Strings.Right("000" & Hex(i), 4) & ":"
+                wDATA = "b" & socketNo.ToString("D2") & ":" & Strings.Right("000" & Hex(i), 4) & ":"
 
                 dataUnit = 16
                 wDATA = wDATA & Strings.Right("0" & Hex(dataUnit), 2) & ":"
@@ -155,7 +155,7 @@ Partial Public Class Form1
                 End If
 
                 ' w<2桁通信番号>:<書き込み位置>
-                wDATA = "w" & CStr(socketNo.ToString("D2")) & ":" & Strings.Right("000" & Hex(FLASHBLOCKSIZE * writeBuff + &H2000), 4)
+                wDATA = "w" & socketNo.ToString("D2") & ":" & Strings.Right("000" & Hex(FLASHBLOCKSIZE * writeBuff + &H2000), 4)
 
                 dLen = Len(wDATA)
                 If write_read_comm(6) = False Then

@@ -96,7 +96,7 @@ Partial Public Class Form1
         ' compares against the exact text sent. Its 19 characters fit the 32-byte field.
         childFrm.writedate = System.DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss") '現在時刻
         StringToByte(&H640, childFrm.writedate, &H20)
-        StringToByte(&H660, "ACCELPUMP", &H20)
+        StringToByte(&H660, DATATYPE_ACCELPUMP, &H20)
         StringToByte(&H680, childFrm.filename, &H80)
         StringToByte(&H700, childFrm.comment, &H100)
 
@@ -208,7 +208,7 @@ Partial Public Class Form1
                     ' first. 21 * 32 * 2 = 1344, so the table ends where the dwell data begins.
                     DataValue = (readTemp(((iThr * 32) + (iSpd)) * 2 + &H0) * &H100) + readTemp(((iThr * 32) + (iSpd)) * 2 + &H1)
                 Else
-                    DataValue = (readTemp(((iThr * 32) + (iSpd - 32)) * 2 + &H0 + &H800) * &H100) + readTemp(((iThr * 32) + (iSpd - 32)) * 2 + &H1 + &H800)
+                    DataValue = (readTemp(((iThr * 32) + (iSpd - 32)) * 2 + &H0 + FLASHBLOCKSIZE) * &H100) + readTemp(((iThr * 32) + (iSpd - 32)) * 2 + &H1 + FLASHBLOCKSIZE)
                 End If
 
                 'マイナス値
@@ -216,7 +216,7 @@ Partial Public Class Form1
                     ' For signed types, words of &H8000 and above are negative, so &HFFF6 becomes
                     ' -10 before scaling by MAP_POINTADJUST.
                     If DataValue >= &H8000 Then
-                        DataValue -= CInt(&H10000)
+                        DataValue -= &H10000
                     End If
                 End If
                 DataValue /= MAP_POINTADJUST(childFrm.dataType)
@@ -253,7 +253,7 @@ Partial Public Class Form1
                 tempDecimal1 = (readTemp((i * 2) + 1344) * &H100) + readTemp((i * 2) + 1344 + &H1)
 
                 If tempDecimal1 >= &H8000 Then
-                    tempDecimal1 -= CInt(&H10000)
+                    tempDecimal1 -= &H10000
                 End If
                 tempDecimal1 /= 10
 
@@ -433,8 +433,8 @@ Partial Public Class Form1
 
         '	データタイプ
         compareString = ByteToString(&H660, &H20).TrimEnd(ControlChars.NullChar, " ")
-        If "ACCELPUMP" <> compareString Then
-            RevCompareText &= vbLf & "Data type: Data=" & "ACCELPUMP" & " Read=" & compareString
+        If DATATYPE_ACCELPUMP <> compareString Then
+            RevCompareText &= vbLf & "Data type: Data=" & DATATYPE_ACCELPUMP & " Read=" & compareString
         Else
             RevCompleteText &= vbLf & "Data type: OK"
         End If

@@ -5,10 +5,7 @@ Public Class Form4
     Private stDCB As DCB
     Private stCOMSTAT As COMSTAT
     Private Sub Form4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim version As String
-        version = "ENIGMA Fire+V"
-
-        Me.Text = String.Format(Me.Text, version)
+        Me.Text = String.Format(Me.Text, ENIGMA_NAME)
         Me.ConnectButton.Enabled = False
         Me.ConnectButton.BackColor = System.Drawing.Color.Gray
 
@@ -184,7 +181,7 @@ Public Class Form4
                 GoTo errend
             End If
 
-            If Chr(Form1.rDATA(7)) + Chr(Form1.rDATA(8)) + Chr(Form1.rDATA(9)) + Chr(Form1.rDATA(10)) <> "Yv06" Then
+            If Chr(Form1.rDATA(7)) + Chr(Form1.rDATA(8)) + Chr(Form1.rDATA(9)) + Chr(Form1.rDATA(10)) <> CONNECTSTRING Then
                 errmessage = My.Resources.comm_ignore_model
                 GoTo errend
             End If

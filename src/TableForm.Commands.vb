@@ -310,8 +310,8 @@ Partial Public Class TableForm
         fullpathname = ""
         writedate = ""
         savedate = ""
-        version = "2.0"
-        model = "CYGNUS_SED8J"
+        version = DATAFILEVER
+        model = DATAMODEL
         comment = ""
         For row = 0 To 20
             For col = 0 To Appsetting.SPDCOLUM(dataType) - 1
