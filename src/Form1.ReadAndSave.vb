@@ -137,7 +137,7 @@ Partial Public Class Form1
                                 readTemp(((th * 32 + spcol - 32) * 2) + 1 + FLASHBLOCKSIZE)
                 End If
 
-                'signed ‚Ì‚Æ‚«
+                'signed のとき
                 If MAP_SIGNFLAG(dtype) = True AndAlso data_temp >= &H8000 Then
                     ' Two's complement: a raw value of &HFFF6 (65526) becomes -10. This only
                     ' applies to map types flagged as signed.
@@ -326,10 +326,10 @@ Partial Public Class Form1
 
         saveFileDlg.FileName = childFrm.filename
 
-        'ƒ_ƒCƒAƒƒO‚ð•\Ž¦‚·‚é
+        'ダイアログを表示する
         rtn = saveFileDlg.ShowDialog()
 
-        'OK ƒ{ƒ^ƒ“‚ª‰Ÿ‚³‚ê‚½‚Ì‚©C³‚µ‚­Šg’£Žq‚ª•t‚¢‚Ä‚¢‚½‚çŒ`Ž®ƒ`ƒFƒbƒNƒAƒEƒgƒAƒŠ‚Ì‚Æ‚«•t‚¢‚ÄŒ»‚í‚ê‚Ü‚¹‚ñ
+        'OK ボタンが押されたのか
         If (rtn <> Windows.Forms.DialogResult.Cancel) Then
             ' The extension is appended when the name does not already end with it, so saving as
             ' "foo" writes "foo" plus PUMP_EXT.
@@ -413,10 +413,10 @@ Partial Public Class Form1
             saveFileDlg.FileName = Microsoft.VisualBasic.Left(saveFileDlg.FileName, saveFileDlg.FileName.Length - 4)
         End If
 
-        'ƒ_ƒCƒAƒƒO‚ð•\Ž¦‚·‚é
+        'ダイアログを表示する
         rtn = saveFileDlg.ShowDialog()
 
-        'OK ƒ{ƒ^ƒ“‚ª‰Ÿ‚³‚ê‚½‚Ì‚©C³‚µ‚­Šg’£Žq‚ª•t‚¢‚Ä‚¢‚½‚çŒ`Ž®ƒ`ƒFƒbƒNƒAƒEƒgƒAƒŠ‚Ì‚Æ‚«•t‚¢‚ÄŒ»‚í‚ê‚Ü‚¹‚ñ
+        'OK ボタンが押されたのか
         If (rtn <> Windows.Forms.DialogResult.Cancel) Then
 
             If Microsoft.VisualBasic.Right(saveFileDlg.FileName, 4) <> ".csv" Then
